@@ -1,0 +1,38 @@
+' App has no code here. ServiceProvider answers only requests for IProvideValueTarget, by
+' returning itself, so a caller can supply a target object and property through SetData before
+' passing it on as an IServiceProvider.
+Class App
+End Class
+
+
+Public Class ServiceProvider
+    Implements IServiceProvider, System.Windows.Markup.IProvideValueTarget
+    Private m_TargetObject As Object
+    Private m_TargetProperty As Object
+
+    Public Function GetService(service As Type) As Object Implements IServiceProvider.GetService
+        ' Any other requested service type gets Nothing.
+        If service Is GetType(System.Windows.Markup.IProvideValueTarget) Then
+            Return Me
+        Else
+            Return Nothing
+        End If
+    End Function
+
+    Friend Sub SetData(targetObject__1 As Object, targetProperty__2 As Object)
+        m_TargetObject = targetObject__1
+        m_TargetProperty = targetProperty__2
+    End Sub
+
+    Public ReadOnly Property TargetObject As Object Implements System.Windows.Markup.IProvideValueTarget.TargetObject
+        Get
+            Return m_TargetObject
+        End Get
+    End Property
+
+    Public ReadOnly Property TargetProperty As Object Implements System.Windows.Markup.IProvideValueTarget.TargetProperty
+        Get
+            Return m_TargetProperty
+        End Get
+    End Property
+End Class

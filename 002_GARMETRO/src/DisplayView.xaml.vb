@@ -1,0 +1,3 @@
+' Code-behind for the display view; its XAML sets DisplayViewViewModel as the data context.
+Public Class DisplayView
+End Class

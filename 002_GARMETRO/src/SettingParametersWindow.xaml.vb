@@ -1,0 +1,4 @@
+' Declares the parameter settings window, with no members of its own.
+Public Class SettingParametersWindow
+
+End Class
