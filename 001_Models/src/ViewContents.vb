@@ -1274,7 +1274,7 @@ Public Class ViewContents
         ' entry's predicate matches. When no row matches, or datas is empty, it returns 0,
         ' which callers cannot tell apart from a match on the first row.
         Dim matchedIndex = 0
-        For Each data In datas
+        For Each data As Dictionary(Of String, String) In datas
             If AutoPositionBindSetting.IsMatchByPredicate(data) Then
                 Return matchedIndex
             End If
@@ -1367,7 +1367,7 @@ Public Class ViewContents
 
     Public Function ShouldPlaySound(datas As IEnumerable(Of Dictionary(Of String, String))) As Boolean
         ' This stops at the first matching row. An empty sequence plays nothing.
-        For Each data In datas
+        For Each data As Dictionary(Of String, String) In datas
             If AudioBindSetting.IsMatchByPredicate(data) Then
                 Return True
             End If

@@ -5,7 +5,7 @@
 ' window.
 Imports Models
 
-Public Class Operation
+Partial Public Class Operation
 
     Public Sub New(ByVal targetEntity As EntityBase, ByVal targetPropertyName As String,
                              ByVal undo As Action, ByVal redo As Action)

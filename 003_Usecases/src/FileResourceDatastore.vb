@@ -72,7 +72,7 @@ Public Class FileResourceDatastore(Of IEnumerable)
                                     ' Whitespace mode splits on both the ASCII space and the
                                     ' full-width space.
                                     parser.Delimiters = {" ", "　"}
-                                Case Models.Resource.FileDelimiterTypes.AnyDelimiter
+                                Case Models.Resource.FileDelimiterTypes.UserSetDelimiter
                                     parser.Delimiters = {resource.AnyDelimiter}
                             End Select
 

@@ -51,14 +51,15 @@ Public Class ResourceDataDatastoreService
 
         Dim container As IResourceDatastore(Of Dictionary(Of String, String)) = Nothing
 
-        ' Types other than File and Odbc leave container as Nothing, and that Nothing is still
-        ' cached under the ID.
         Select Case resource.DataStoreType
-            Case Resource.DataStoreTypes.File
+            Case Resource.DataStoreTypes.FileDataStore
                 container = New FileResourceDatastore(Of Dictionary(Of String, String))()
 
-            Case Resource.DataStoreTypes.Odbc
+            Case Resource.DataStoreTypes.OdbcDataStore
                 container = New ODBCResourceDatastore(Of Dictionary(Of String, String))()
+
+            Case Resource.DataStoreTypes.IB_PUMPDataStore
+                container = New IB_PUMPResourceDatastore(Of Dictionary(Of String, String))()
 
         End Select
 

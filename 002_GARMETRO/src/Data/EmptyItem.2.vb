@@ -2,7 +2,7 @@
 Imports System.Dynamic
 
 Namespace Data
-Public Class EmptyItem
+Partial Public Class EmptyItem
     Inherits DynamicObject
 
     Public Overrides Function TryGetMember(binder As GetMemberBinder, ByRef result As Object) As Boolean
