@@ -112,5 +112,17 @@ Public Class SQLiteConfiguration
     Public Sub New()
         SetProviderFactory("System.Data.SQLite", SQLiteFactory.Instance)
         SetProviderServices("System.Data.SQLite", DirectCast(System.Data.SQLite.EF6.SQLiteProviderFactory.Instance.GetService(GetType(Core.Common.DbProviderServices)), Core.Common.DbProviderServices))
+        SetProviderFactoryResolver(New SQLiteFactoryResolver)
     End Sub
+
+    ''' <summary>
+    ''' The engine's .NET Standard connection names no factory of its own.
+    ''' </summary>
+    Private Class SQLiteFactoryResolver
+        Implements Infrastructure.IDbProviderFactoryResolver
+
+        Public Function ResolveProviderFactory(connection As Common.DbConnection) As Common.DbProviderFactory Implements Infrastructure.IDbProviderFactoryResolver.ResolveProviderFactory
+            Return If(TypeOf connection Is SQLiteConnection, SQLiteFactory.Instance, Common.DbProviderFactories.GetFactory(connection))
+        End Function
+    End Class
 End Class
