@@ -31,6 +31,22 @@ Public Class Parts
         Me.Contents.Add(c)
     End Sub
 
+    ''' <summary>
+    ''' Puts back contents taken out by RemoveContents (undo and redo).
+    ''' </summary>
+    Public Sub AddContents(target As Contents)
+        Me.Contents.Add(target)
+    End Sub
+
+    ''' <summary>
+    ''' Appends a copy of the contents, in front of the others.
+    ''' </summary>
+    Public Sub AddCopyContents(target As Contents)
+        Dim c = target.Clone()
+        c.ZIndex = Me.Contents.Max(Function(x) x.ZIndex) + 1
+        Me.Contents.Add(c)
+    End Sub
+
     Public Sub RemoveContents(target As Contents)
         Me.Contents.Remove(target)
     End Sub

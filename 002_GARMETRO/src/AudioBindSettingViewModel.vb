@@ -59,7 +59,7 @@ Public Class AudioBindSettingViewModel
             ' Created on first read with the DefaultCell type, so Resource and UniqueKey always
             ' have a part and a key list to work on even if none was assigned.
             If IsNothing(_ViewParts) Then
-                _ViewParts = Models.ViewParts.Create(ViewParts.ViewPartsTypes.DefaultCell, 0, 0, 0, 0, Nothing, Nothing)
+                _ViewParts = Models.ViewParts.Create(ViewParts.ViewPartsTypes.Audio, 0, 0, 0, 0, Nothing, Nothing)
             End If
             Return _ViewParts
         End Get
@@ -108,9 +108,9 @@ Public Class AudioBindSettingViewModel
     <Browsable(False)>
     Public ReadOnly Property PlayModeText As String
         Get
-            ' Lamp mode labels SettingValue as a play time; every other mode labels the same
+            ' PlayTime mode labels SettingValue as a play time; every other mode labels the same
             ' integer as a repeat count.
-            If PlayMode = AudioSource.PlayModes.Lamp Then
+            If PlayMode = AudioSource.PlayModes.PlayTime Then
                 Return My.Resources.PlayTime
             Else
                 Return My.Resources.RepeatCount
@@ -143,7 +143,7 @@ Public Class AudioBindSettingViewModel
         End Get
         Set(value As Resource)
             'uniqueKey変更
-            ViewDatastoreService.DeleteUniqueKeys(ViewParts.UniqueKey)
+            Services.ViewDatastoreService.DeleteUniqueKeys(ViewParts.UniqueKey)
             ViewParts.SetUniqueKey(value)
             ' Assigning Nothing raises UniqueKey and makes its getter rebuild the wrappers from
             ' the part's new keys on the next read.

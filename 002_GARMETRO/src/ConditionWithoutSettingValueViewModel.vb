@@ -40,17 +40,17 @@ Public Class ConditionWithoutSettingValueViewModel(Of T)
             ' Each known comparison maps to its operator symbol; any other value keeps the name
             ' its ToString gives.
             Select Case Comparison
-                Case ComparisonPredicate.En
+                Case ComparisonPredicate.Equal
                     comparisonSymbol = "="
-                Case ComparisonPredicate.Gt
+                Case ComparisonPredicate.GreaterThan
                     comparisonSymbol = ">"
-                Case ComparisonPredicate.Ge
+                Case ComparisonPredicate.GreaterThanOrEqualTo
                     comparisonSymbol = ">="
-                Case ComparisonPredicate.Lt
+                Case ComparisonPredicate.LessThan
                     comparisonSymbol = "<"
-                Case ComparisonPredicate.Le
+                Case ComparisonPredicate.LessThanOrEqualTo
                     comparisonSymbol = "<="
-                Case ComparisonPredicate.Ne
+                Case ComparisonPredicate.Unequal
                     comparisonSymbol = "<>"
                 Case Else
 

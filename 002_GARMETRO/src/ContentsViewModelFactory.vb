@@ -11,7 +11,7 @@ Public Class ContentsViewModelFactory
     ''' </summary>
     Public Shared Function Create(contents As Contents, propertyChangeAction As Action) As ContentsViewModelBase
         Select Case contents.ContentsType
-            Case Contents.ContentsTypes.TextContents
+            Case Contents.ContentsTypes.Text
                 Return New TextContentsViewModel(contents, propertyChangeAction)
             Case Contents.ContentsTypes.Rectangle
                 Return New RectangleContentsViewModel(contents, propertyChangeAction)

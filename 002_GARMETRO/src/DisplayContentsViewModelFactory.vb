@@ -12,7 +12,7 @@ Public Class DisplayContentsViewModelFactory
     ''' </summary>
     Public Shared Function Create(viewContents As ViewContents) As DisplayContentsViewModelBase
         Select Case viewContents.ViewContentsType
-            Case ViewContents.ViewContentsTypes.TextContents
+            Case ViewContents.ViewContentsTypes.Text
                 Return New TextDisplayContentsViewModel(viewContents)
             Case ViewContents.ViewContentsTypes.Image
                 Return New ImageDisplayContentsViewModel(viewContents)
@@ -34,7 +34,7 @@ Public Class DisplayContentsViewModelFactory
                 Return New StackedColumnChartDisplayContentsViewModel(viewContents)
             Case ViewContents.ViewContentsTypes.ProgressBar
                 Return New ProgressBarDisplayContentsViewModel(viewContents)
-            Case ViewContents.ViewContentsTypes.Camera
+            Case ViewContents.ViewContentsTypes.CameraView
                 Return New CameraDisplayContentsViewModel(viewContents)
             Case ViewContents.ViewContentsTypes.LineChart
                 Return New LineChartDisplayContentsViewModel(viewContents)

@@ -77,7 +77,7 @@ Public Class ParameterBindSettingViewModel
             ' The operation is added before DefaultValue is overwritten, so it still sees the
             ' previous string; its callback raises Parameters so the grid refreshes when the
             ' change is undone or redone.
-            UndoRedoService.AddOperation(New Operation(Of String)(Me.BindSetting, NameOf(BindSetting.DefaultValue), BindSetting.DefaultValue, value.ToString, Sub()
+            Services.UndoRedoService.AddOperation(New Operation(Of String)(Me.BindSetting, NameOf(BindSetting.DefaultValue), BindSetting.DefaultValue, value.ToString, Sub()
                                                                                                                                                                       RaisePropertyChanged(NameOf(Parameters))
                                                                                                                                                                   End Sub), False)
 
@@ -111,7 +111,7 @@ Public Class ParameterBindSettingViewModel
         Dim hasViewId As Boolean = Not String.IsNullOrEmpty(_ViewIdBindSetting.DefaultValue)
         Dim parameterList = New List(Of Parameter)(Me.Parameters)
         If hasViewId Then
-            Dim view = ViewDatastoreService.GetView(Integer.Parse(_ViewIdBindSetting.DefaultValue), True)
+            Dim view = Services.ViewDatastoreService.GetView(Integer.Parse(_ViewIdBindSetting.DefaultValue), True)
             If Not IsNothing(view) Then
                 ' Example: stored [A] and parameter keys B, A, B across the parts give sorted
                 ' distinct [A, B]; only B is missing, so the window opens with [A, B].

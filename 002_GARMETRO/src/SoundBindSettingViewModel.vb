@@ -57,7 +57,7 @@ Public Class SoundBindSettingViewModel
             ' A DefaultCell part is made on first read so the key handling below always has a part
             ' to use.
             If IsNothing(_ViewParts) Then
-                _ViewParts = Models.ViewParts.Create(ViewParts.ViewPartsTypes.DefaultCell, 0, 0, 0, 0, Nothing, Nothing)
+                _ViewParts = Models.ViewParts.Create(ViewParts.ViewPartsTypes.Audio, 0, 0, 0, 0, Nothing, Nothing)
             End If
             Return _ViewParts
         End Get
@@ -127,7 +127,7 @@ Public Class SoundBindSettingViewModel
         End Get
         Set(value As Resource)
             'uniqueKey変更
-            ViewDatastoreService.DeleteUniqueKeys(ViewParts.UniqueKey)
+            Services.ViewDatastoreService.DeleteUniqueKeys(ViewParts.UniqueKey)
             ViewParts.SetUniqueKey(value)
             ' Dropping the cache raises UniqueKey and makes its getter rebuild the wrappers from
             ' the new keys.

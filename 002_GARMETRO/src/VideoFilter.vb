@@ -51,7 +51,7 @@ Public Class VideoFilter
     End Function
 
     Public Shared Sub ReleaseVideos()
-        For Each filter In GetVideoFilters()
+        For Each filter As VideoFilter In GetVideoFilters()
             filter.Dispose()
         Next
         ' The next GetVideoFilters call starts a new empty list.

@@ -32,7 +32,7 @@ Public Class ViewContentsViewModelFactory
                 Return New StackedColumnChartViewContentsViewModel(viewContents, propertyChangeAction)
             Case ViewContents.ViewContentsTypes.ProgressBar
                 Return New ProgressBarViewContentsViewModel(viewContents, propertyChangeAction)
-            Case ViewContents.ViewContentsTypes.Camera
+            Case ViewContents.ViewContentsTypes.CameraView
                 Return New CameraViewContentsViewModel(viewContents, propertyChangeAction)
             Case ViewContents.ViewContentsTypes.LineChart
                 Return New LineChartViewContentsViewModel(viewContents, propertyChangeAction)

@@ -133,13 +133,13 @@ Public Class ViewsDetailViewModel
             View.Title = My.Resources.View + ViewNumber.ToString
             View.Memo = String.Empty
         Else
-            targetView = ViewDatastoreService.GetView(View.ID, False)
+            targetView = Services.ViewDatastoreService.GetView(View.ID, False)
         End If
 
         ' GoToPage is routed up from the input element that raised the command. The target page's
         ' view model gets targetView only if it derives from ViewModelBase(Of Models.View),
         ' because that type match is exact.
-        NavigationCommands.GoToPage.Execute(New NavigateUri(Of Models.View)("/Pages/ViewEdits/ViewEdit.xaml", targetView), parameter)
+        Input.NavigationCommands.GoToPage.Execute(New NavigateUri(Of Models.View)("/Pages/ViewEdits/ViewEdit.xaml", targetView), parameter)
     End Sub
 
     ''' <summary>
@@ -162,9 +162,9 @@ Public Class ViewsDetailViewModel
     Private Sub DisplayView(parameter As IInputElement)
         ' Unlike EditOrCreate, this always looks up by View.ID whatever CreateFlag is, and passes
         ' True rather than False.
-        Dim targetview = ViewDatastoreService.GetView(View.ID, True)
+        Dim targetview = Services.ViewDatastoreService.GetView(View.ID, True)
 
-        NavigationCommands.GoToPage.Execute(New NavigateUri(Of Models.View)("/Pages/DisplayView/DisplayView.xaml", targetview), parameter)
+        Input.NavigationCommands.GoToPage.Execute(New NavigateUri(Of Models.View)("/Pages/DisplayView/DisplayView.xaml", targetview), parameter)
     End Sub
 
 #End Region

@@ -7,7 +7,11 @@ Imports System.IO
 Public Class ViewDatastoreService
     Public Function GetViews() As IEnumerable(Of View)
         ' Bind settings are not loaded here. Use GetView for those.
-        Return SettingContext.DbContext.Views.Include("ViewParts").Include("ViewParts.ViewContents").Include("ViewParts.UniqueKey").ToList
+        ' The SQLite provider cannot join both part collections in one query (APPLY), so the
+        ' unique keys load into the same context in a second query.
+        Dim views = SettingContext.DbContext.Views.Include("ViewParts").Include("ViewParts.ViewContents").ToList
+        SettingContext.DbContext.ViewParts.Include("UniqueKey").Load
+        Return views
     End Function
 
     Public Function GetView(ByVal targetId As Integer, Optional ByVal withBindSettings As Boolean = True) As View

@@ -25,7 +25,7 @@ Namespace Livet
                 _Messenger = value
             End Set
         End Property
-        Public ReadOnly Property CompositeDisposable As New LivetCompositeDisposable()
+        Public Property CompositeDisposable As New LivetCompositeDisposable()
         Protected Overridable Sub Dispose(disposing As Boolean)
             If disposing Then CompositeDisposable.Dispose()
         End Sub
@@ -66,7 +66,10 @@ Namespace Livet.Commands
         Public Sub RaiseCanExecuteChanged()
             RaiseEvent CanExecuteChanged(Me, EventArgs.Empty)
         End Sub
-        Public MustOverride Function CanExecute(parameter As Object) As Boolean Implements ICommand.CanExecute
+        Public MustOverride ReadOnly Property CanExecute As Boolean
+        Private Function CanExecuteCommand(parameter As Object) As Boolean Implements ICommand.CanExecute
+            Return CanExecute
+        End Function
         Public MustOverride Sub ExecuteCommand(parameter As Object) Implements ICommand.Execute
     End Class
 
@@ -78,14 +81,16 @@ Namespace Livet.Commands
             _execute = execute
             _canExecute = canExecute
         End Sub
-        Public Overrides Function CanExecute(parameter As Object) As Boolean
-            Return _canExecute Is Nothing OrElse _canExecute()
-        End Function
+        Public Overrides ReadOnly Property CanExecute As Boolean
+            Get
+                Return _canExecute Is Nothing OrElse _canExecute()
+            End Get
+        End Property
         Public Overrides Sub ExecuteCommand(parameter As Object)
             Execute()
         End Sub
         Public Sub Execute()
-            If CanExecute(Nothing) Then _execute()
+            If CanExecute Then _execute()
         End Sub
     End Class
 
@@ -97,14 +102,16 @@ Namespace Livet.Commands
             _execute = execute
             _canExecute = canExecute
         End Sub
-        Public Overrides Function CanExecute(parameter As Object) As Boolean
-            Return _canExecute Is Nothing OrElse _canExecute()
-        End Function
+        Public Overrides ReadOnly Property CanExecute As Boolean
+            Get
+                Return _canExecute Is Nothing OrElse _canExecute()
+            End Get
+        End Property
         Public Overrides Sub ExecuteCommand(parameter As Object)
             Execute(CType(parameter, T))
         End Sub
         Public Sub Execute(parameter As T)
-            If CanExecute(Nothing) Then _execute(parameter)
+            If CanExecute Then _execute(parameter)
         End Sub
     End Class
 End Namespace
@@ -161,6 +168,9 @@ Namespace Livet.Messaging
     Public Class InteractionMessenger
         Public Sub Raise(message As InteractionMessage)
         End Sub
+        Public Function RaiseAsync(message As InteractionMessage) As Threading.Tasks.Task
+            Return Threading.Tasks.Task.CompletedTask
+        End Function
         Public Function GetResponse(Of T As InteractionMessage)(message As T) As T
             Return message
         End Function

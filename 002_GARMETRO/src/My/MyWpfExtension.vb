@@ -28,12 +28,12 @@ Namespace My
         ''' <summary>
         ''' 現在の WPF アプリケーションを表します。
         ''' </summary>
-        Friend ReadOnly Property Application() As Global.GARMETRO.Application
+        Friend ReadOnly Property Application() As Global.GARMETRO.App
             Get
                 ' Casts the current WPF application to the project's own Application type. If
                 ' Application.Current is Nothing the result is Nothing, and if a different
                 ' Application subclass is current the cast throws InvalidCastException.
-                Return CType(Global.System.Windows.Application.Current, Global.GARMETRO.Application)
+                Return CType(Global.System.Windows.Application.Current, Global.GARMETRO.App)
             End Get
         End Property
         ''' <summary>
@@ -86,7 +86,6 @@ Namespace My
         ''' <summary>
         ''' My WPF アプリケーションのウィンドウ用のクラス。
         ''' </summary>
-        <Global.Microsoft.VisualBasic.MyGroupCollection("System.Windows.Window", "Create__Instance__", "Dispose__Instance__", "My.MyWpfExtenstionModule.Windows")> _
         <Global.System.Diagnostics.CodeAnalysis.SuppressMessage("Microsoft.Performance", "CA1811:AvoidUncalledPrivateCode")> _
         <Global.System.ComponentModel.EditorBrowsable(Global.System.ComponentModel.EditorBrowsableState.Never)> _
         Friend NotInheritable Class MyWindows

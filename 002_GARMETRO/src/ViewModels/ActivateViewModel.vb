@@ -59,7 +59,7 @@ Namespace ViewModels
             If result = UnifaceActivator.Activator.ActivateResult.Success Then ProductKey = String.Empty
             If isTrial AndAlso Not Services.ActivateService.IsTrial Then
                 ModernDialog.ShowMessage(My.Resources.ProductRestart, My.Resources.Notice, MessageBoxButton.OK)
-                Application.Restart()
+                My.Application.Restart()
             End If
         End Sub
 
@@ -91,7 +91,7 @@ Namespace ViewModels
             ' restart follows whenever the service reports trial afterwards, whatever the result.
             If Services.ActivateService.IsTrial Then
                 ModernDialog.ShowMessage(My.Resources.TrialRestart, My.Resources.Notice, MessageBoxButton.OK)
-                Application.Restart()
+                My.Application.Restart()
             End If
         End Sub
 

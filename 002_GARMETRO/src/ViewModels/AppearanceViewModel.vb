@@ -202,7 +202,7 @@ Public Class AppearanceViewModel
 
                 ' The setting is saved before the culture switch, so the choice persists across
                 ' restarts.
-                Application.ChangeCulture(My.Settings.Language)
+                My.Application.ChangeCulture(My.Settings.Language)
             End If
         End Set
     End Property

@@ -149,7 +149,7 @@ Namespace ViewModels
                 ' string as well as the new one; a change from 10 to 25 records "10" and "25". Its
                 ' callback raises DefaultValue so the grid refreshes when the change is undone or
                 ' redone.
-                UndoRedoService.AddOperation(New Operation(Of String)(BindSetting,
+                Services.UndoRedoService.AddOperation(New Operation(Of String)(BindSetting,
                                                            NameOf(BindSetting.DefaultValue),
                                                            BindSetting.DefaultValue,
                                                            value.ToString(),
@@ -284,7 +284,7 @@ Namespace ViewModels
             ' the first remaining condition, or to Nothing when none are left, which disables the
             ' command.
             BindSetting.RemoveCondition(SelectedCondition.Condition)
-            ViewDatastoreService.DeleteConditions({SelectedCondition.Condition})
+            Services.ViewDatastoreService.DeleteConditions({SelectedCondition.Condition})
             Conditions.Remove(SelectedCondition)
             SelectedCondition = Conditions.FirstOrDefault()
             PropertyChangeAction.Invoke()

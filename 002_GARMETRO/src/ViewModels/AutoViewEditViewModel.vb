@@ -121,7 +121,7 @@ Namespace ViewModels
                 ' Fetched once from ViewDatastoreService and cached; stays Nothing until an
                 ' AutoView is loaded.
                 If Not IsNothing(_Views) Then Return _Views
-                _Views = ViewDatastoreService.GetViews
+                _Views = Services.ViewDatastoreService.GetViews
                 Return _Views
             End Get
         End Property
@@ -189,7 +189,7 @@ Namespace ViewModels
                     ' Yes discards the edits through RejectChanges and lets navigation go on; No
                     ' cancels navigation and keeps the page open.
                     IsChanged = False
-                    AutoViewDatastoreService.RejectChanges()
+                    Services.AutoViewDatastoreService.RejectChanges()
                 Else
 
                     If result = MessageBoxResult.No Then
@@ -228,8 +228,8 @@ Namespace ViewModels
             For i = 0 To AutoViewConfigs.Count - 1
                 AutoViewConfigs(i).DisplayOrder = i + 1
             Next
-            AutoViewDatastoreService.InsertOrUpdateAutoViews(New AutoView() {AutoView})
-            AutoViewDatastoreService.SaveChanges()
+            Services.AutoViewDatastoreService.InsertOrUpdateAutoViews(New AutoView() {AutoView})
+            Services.AutoViewDatastoreService.SaveChanges()
             ' Cleared before navigating so OnNavigatingFrom does not ask to discard what was just
             ' saved.
             IsChanged = False
@@ -341,7 +341,7 @@ Namespace ViewModels
             ' Removes the config from the model and also asks the datastore to delete it, so the
             ' list rebuilt after the raise no longer holds it.
             AutoView.RemoveAutoViewConfig(parameter.AutoViewConfig)
-            AutoViewDatastoreService.DeleteAutoViewConfigs(New AutoViewConfig() {parameter.AutoViewConfig})
+            Services.AutoViewDatastoreService.DeleteAutoViewConfigs(New AutoViewConfig() {parameter.AutoViewConfig})
             IsChanged = True
             SaveCommand.RaiseCanExecuteChanged()
             RaisePropertyChanged("AutoViewConfigs")
@@ -366,8 +366,8 @@ Namespace ViewModels
                                                                       My.Resources.Resources.WarningDialogTitle, MessageBoxButton.YesNo)
 
             If result = MessageBoxResult.No Then Return
-            AutoViewDatastoreService.DeleteAutoViews(New AutoView() {AutoView})
-            AutoViewDatastoreService.SaveChanges()
+            Services.AutoViewDatastoreService.DeleteAutoViews(New AutoView() {AutoView})
+            Services.AutoViewDatastoreService.SaveChanges()
             ' Cleared so the navigation below is not stopped by the discard prompt.
             IsChanged = False
             NavigationCommands.GoToPage.Execute("/Pages/AutoViews/AutoViews.xaml", Nothing)

@@ -20,7 +20,7 @@ Namespace ViewModels
             End If
             _AutoViews.Clear()
 
-            For Each item In From c In AutoViewDatastoreService.GetAutoViews Order By c.Title Select c
+            For Each item In From c In Services.AutoViewDatastoreService.GetAutoViews Order By c.Title Select c
                 _AutoViews.Add(New AutoViewsDetailViewModel(item, False, 1))
             Next
             ' A new, unsaved AutoView with a localized placeholder title and memo is appended

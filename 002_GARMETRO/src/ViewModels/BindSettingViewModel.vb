@@ -83,7 +83,7 @@ Namespace ViewModels
                 ' PropertyChanged, but they do not call PropertyChangeAction. For example,
                 ' changing 5 to 8 makes undo write "5" and pass 5 to the callbacks, and makes redo
                 ' write "8" and pass 8.
-                UndoRedoService.AddOperation(New Operation(Me.BindSetting, "DefaultValue",
+                Services.UndoRedoService.AddOperation(New Operation(Me.BindSetting, "DefaultValue",
                                                                                Sub()
                                                                                    ' to OLD value
                                                                                    Me.BindSetting.DefaultValue = oldValue.ToString
@@ -249,7 +249,7 @@ Namespace ViewModels
             ' then dropped from the list. Afterwards the selection falls back to the first
             ' remaining item, or to Nothing, which disables the command.
             Me.BindSetting.RemoveCondition(Me.SelectedCondition.Condition)
-            ViewDatastoreService.DeleteConditions({Me.SelectedCondition.Condition})
+            Services.ViewDatastoreService.DeleteConditions({Me.SelectedCondition.Condition})
             Me.Conditions.Remove(Me.SelectedCondition)
             SelectedCondition = Me.Conditions.FirstOrDefault
             Me.PropertyChangeAction.Invoke()

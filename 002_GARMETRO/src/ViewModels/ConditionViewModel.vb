@@ -164,19 +164,19 @@ Namespace ViewModels
                     Case ComparisonPredicate.Equal
                         comparisonText = "="
                         Exit Select
-                    Case ComparisonPredicate.NotEqual
+                    Case ComparisonPredicate.Unequal
                         comparisonText = "<>"
                         Exit Select
-                    Case ComparisonPredicate.Grather
+                    Case ComparisonPredicate.GreaterThan
                         comparisonText = ">"
                         Exit Select
-                    Case ComparisonPredicate.GratherEqual
+                    Case ComparisonPredicate.GreaterThanOrEqualTo
                         comparisonText = ">="
                         Exit Select
-                    Case ComparisonPredicate.Less
+                    Case ComparisonPredicate.LessThan
                         comparisonText = "<"
                         Exit Select
-                    Case ComparisonPredicate.LessEqual
+                    Case ComparisonPredicate.LessThanOrEqualTo
                         comparisonText = "<="
                         Exit Select
                 End Select

@@ -85,7 +85,7 @@ Namespace ViewModels
                 ' The operation is built before the assignment below, so Contents.Name still holds
                 ' the old value and the recorded pair is old then new; its callback raises
                 ' PropertyChanged for Name so bound views refresh when the operation runs it.
-                UndoRedoService.AddOperation(New Operation(Of String)(Contents, "Name", Contents.Name, value, Sub()
+                Services.UndoRedoService.AddOperation(New Operation(Of String)(Contents, "Name", Contents.Name, value, Sub()
                                                                                                                    MyBase.RaisePropertyChanged("Name")
                                                                                                                End Sub), False)
                 Contents.Name = value
@@ -107,7 +107,7 @@ Namespace ViewModels
                 Dim current = Contents.GetRect
                 Contents.Left = value
                 Dim [next] = Contents.GetRect()
-                UndoRedoService.AddOperation(New Operation(Contents, "Move",
+                Services.UndoRedoService.AddOperation(New Operation(Contents, "Move",
                                         Sub()
                                             Contents.SetRect(current)
                                             MyBase.RaisePropertyChanged("Left")
@@ -139,7 +139,7 @@ Namespace ViewModels
                 Dim current = Contents.GetRect
                 Contents.Top = value
                 Dim [next] = Contents.GetRect()
-                UndoRedoService.AddOperation(New Operation(Contents, "Move",
+                Services.UndoRedoService.AddOperation(New Operation(Contents, "Move",
                                         Sub()
                                             Contents.SetRect(current)
                                             MyBase.RaisePropertyChanged("Left")
@@ -169,7 +169,7 @@ Namespace ViewModels
                 Dim current = Contents.GetRect
                 Contents.Width = value
                 Dim [next] = Contents.GetRect()
-                UndoRedoService.AddOperation(New Operation(Contents, "Move",
+                Services.UndoRedoService.AddOperation(New Operation(Contents, "Move",
                                         Sub()
                                             Contents.SetRect(current)
                                             MyBase.RaisePropertyChanged("Left")
@@ -198,7 +198,7 @@ Namespace ViewModels
                 Dim current = Contents.GetRect
                 Contents.Height = value
                 Dim [next] = Contents.GetRect()
-                UndoRedoService.AddOperation(New Operation(Contents, "Move",
+                Services.UndoRedoService.AddOperation(New Operation(Contents, "Move",
                                         Sub()
                                             Contents.SetRect(current)
                                             MyBase.RaisePropertyChanged("Left")
@@ -226,7 +226,7 @@ Namespace ViewModels
             Set(value As Integer)
                 ' Recorded as a named old and new integer pair like Name; there is no range check
                 ' here, so negative or duplicate layer values are stored as given.
-                UndoRedoService.AddOperation(New Operation(Of Integer)(Contents, "ZIndex", Contents.ZIndex, value,
+                Services.UndoRedoService.AddOperation(New Operation(Of Integer)(Contents, "ZIndex", Contents.ZIndex, value,
                     Sub()
                         MyBase.RaisePropertyChanged("ZIndex")
                     End Sub), False)
@@ -245,7 +245,7 @@ Namespace ViewModels
                 ' RotateTransform to Angle, so a change here turns the element once
                 ' PropertyChanged fires, unless a rotate animation is running and overrides the
                 ' bound value.
-                UndoRedoService.AddOperation(New Operation(Of Double)(Contents, "Angle", Contents.Angle, value, Sub()
+                Services.UndoRedoService.AddOperation(New Operation(Of Double)(Contents, "Angle", Contents.Angle, value, Sub()
                                                                                                                      MyBase.RaisePropertyChanged("Angle")
                                                                                                                  End Sub), False)
                 Contents.Angle = value
@@ -270,7 +270,7 @@ Namespace ViewModels
                 ' assigned only in SetBaseValue, so this throws NullReferenceException if
                 ' SetBaseValue has not run.
                 StartRotateAnimationAction.Invoke(value)
-                UndoRedoService.AddOperation(New Operation(Contents, "RotateAnimation",
+                Services.UndoRedoService.AddOperation(New Operation(Contents, "RotateAnimation",
                 Sub()
                     Contents.RotateAnimation = current
                     StartRotateAnimationAction.Invoke(current)
@@ -304,7 +304,7 @@ Namespace ViewModels
                 Contents.BlinkAnimation = value
                 Dim [next] = Contents.BlinkAnimation
                 StartBlinkAnimationAction.Invoke(value)
-                UndoRedoService.AddOperation(New Operation(Contents, "BlinkAnimation",
+                Services.UndoRedoService.AddOperation(New Operation(Contents, "BlinkAnimation",
                 Sub()
                     Contents.BlinkAnimation = current
                     StartBlinkAnimationAction.Invoke(current)
@@ -348,13 +348,13 @@ Namespace ViewModels
                                              Select Case type
                                                  Case Contents.RotateAnimationTypes.None
                                                      da = Nothing
-                                                 Case Contents.RotateAnimationTypes.Clockwise
+                                                 Case Contents.RotateAnimationTypes.Right
                                                      ' Clockwise turns from 0 to 360 degrees every 2
                                                      ' seconds and repeats without end; in WPF a rising
                                                      ' angle rotates clockwise, so CounterClockwise runs
                                                      ' the same range backwards.
                                                      da = New DoubleAnimation(0, 360.0, New System.Windows.Duration(TimeSpan.FromSeconds(2.0))) With {.RepeatBehavior = RepeatBehavior.Forever}
-                                                 Case Contents.RotateAnimationTypes.CounterClockwise
+                                                 Case Contents.RotateAnimationTypes.Left
                                                      da = New DoubleAnimation(360.0, 0, New System.Windows.Duration(TimeSpan.FromSeconds(2.0))) With {.RepeatBehavior = RepeatBehavior.Forever}
                                                  Case Else
                                                      ' An undefined enum value throws before

@@ -42,7 +42,7 @@ Namespace ViewModels
             Set(value As DisplayFormat)
                 ' The undo operation captures the previous string before it is overwritten. Its
                 ' callback raises DefaultValue, so an undo or redo refreshes the combo box.
-                UndoRedoService.AddOperation(New Operation(Of String)(BindSetting,
+                Services.UndoRedoService.AddOperation(New Operation(Of String)(BindSetting,
                                                            NameOf(BindSetting.DefaultValue),
                                                            BindSetting.DefaultValue,
                                                            value.ToString(),

@@ -46,10 +46,9 @@ Namespace ViewModels
         Public ReadOnly Property ViewContents As List(Of DisplayContentsViewModelBase)
             Get
                 If IsNothing(_ViewContents) Then
-                    ' Barcode contents are filtered out before the factory runs, so they get
-                    ' neither data nor a visual; the list keeps the model's content order.
+                    ' The list keeps the model's content order.
                     _ViewContents =
-                    ViewParts.ViewContents.Where(Function(c) Not c.ViewContentsType = Models.ViewContents.ViewContentsTypes.BARCODE).
+                    ViewParts.ViewContents.
                     Select(Function(c) DisplayContentsViewModelFactory.Create(c)).ToList()
                 End If
                 Return _ViewContents
@@ -95,7 +94,7 @@ Namespace ViewModels
         ''' </summary>
         Public Overridable Sub RefreshResource()
             Dim datas As IEnumerable(Of Dictionary(Of String, String)) =
-                ResourceDataDatastoreService.GetResources(ViewParts.Resource, False)
+                Services.ResourceDataDatastoreService.GetResources(ViewParts.Resource, False)
             If Not IsNothing(datas) Then
                 Dim bindData As Dictionary(Of String, String) = Nothing
                 ' Key matching only applies when the resource declares at least one key column;
@@ -376,13 +375,13 @@ Namespace ViewModels
                 Select Case type
                     Case Contents.RotateAnimationTypes.None
                         animation = Nothing
-                    Case Contents.RotateAnimationTypes.ClockWise
+                    Case Contents.RotateAnimationTypes.Right
                         animation = New DoubleAnimation(0, 360,
                             New Duration(TimeSpan.FromSeconds(2))) With {
                             .RepeatBehavior = RepeatBehavior.Forever
                         }
                     ' Runs from 360 down to 0, turning the other way at the same speed.
-                    Case Contents.RotateAnimationTypes.CounterclockWise
+                    Case Contents.RotateAnimationTypes.Left
                         animation = New DoubleAnimation(360, 0,
                             New Duration(TimeSpan.FromSeconds(2))) With {
                             .RepeatBehavior = RepeatBehavior.Forever
@@ -401,8 +400,8 @@ Namespace ViewModels
             End Sub
             StartRotateAnimationAction.Invoke(RotateAnimationValue)
 
-            ' Animates opacity between 0 and 1; AutoReverse doubles each cycle, so Slow fades out
-            ' and in every 400 ms and Normal every 1.6 s. None removes the animation and restores
+            ' Animates opacity between 0 and 1; AutoReverse doubles each cycle, so Fast fades out
+            ' and in every 400 ms and Slow every 1.6 s. None removes the animation and restores
             ' the element's own opacity.
             StartBlinkAnimationAction =
             Sub(type)
@@ -410,7 +409,7 @@ Namespace ViewModels
                 Select Case type
                     Case Contents.BlinkAnimationTypes.None
                         animation = Nothing
-                    Case Contents.BlinkAnimationTypes.Slow
+                    Case Contents.BlinkAnimationTypes.Fast
                         animation = New DoubleAnimation(0, 1,
                             New Duration(TimeSpan.FromMilliseconds(200))) With {
                             .RepeatBehavior = RepeatBehavior.Forever,
@@ -419,7 +418,7 @@ Namespace ViewModels
                                 .EasingMode = EasingMode.EaseInOut
                             }
                         }
-                    Case Contents.BlinkAnimationTypes.Normal
+                    Case Contents.BlinkAnimationTypes.Slow
                         animation = New DoubleAnimation(0, 1,
                             New Duration(TimeSpan.FromMilliseconds(800))) With {
                             .RepeatBehavior = RepeatBehavior.Forever,

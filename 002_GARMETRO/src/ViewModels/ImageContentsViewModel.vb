@@ -24,14 +24,14 @@ Namespace ViewModels
 
         <Attribute.LocalizedDisplayName("Stretch")>
         <Xceed.Wpf.Toolkit.PropertyGrid.Attributes.PropertyOrder(10)>
-        Public Property ImageStretch As Windows.Media.Stretch
+        Public Property ImageStretch As System.Windows.Media.Stretch
             Get
                 Return Contents.ImageStretch
             End Get
-            Set(ByVal value As Windows.Media.Stretch)
+            Set(ByVal value As System.Windows.Media.Stretch)
                 ' The enum value is recorded as it is, and the old one is read before
                 ' Contents.ImageStretch is overwritten.
-                Services.UndoRedoService.AddOperation(New Operation(Of Windows.Media.Stretch)(Contents, "ImageStretch", Contents.ImageStretch, value, Sub()
+                Services.UndoRedoService.AddOperation(New Operation(Of System.Windows.Media.Stretch)(Contents, "ImageStretch", Contents.ImageStretch, value, Sub()
                                                                                                                                                           Me.RaisePropertyChanged("ImageStretch")
                                                                                                                                                       End Sub), False)
                 Contents.ImageStretch = value

@@ -75,7 +75,7 @@ Namespace ViewModels
                 ' Both conditions must hold: a chart type other than None, and a configured column
                 ' for the second dependent value. ChartType2 is read from the bound data, so the
                 ' result can differ between calls.
-                Return Me.ChartType2 <> Models.ViewParts.ChartType.None AndAlso Not IsNothing(Me.ViewContents.DependentValuePath2BindSetting.BindColmun)
+                Return Me.ChartType2 <> Models.ViewParts.ChartType.なし AndAlso Not IsNothing(Me.ViewContents.DependentValuePath2BindSetting.BindColmun)
             End Get
         End Property
         ''' <summary>
@@ -300,9 +300,9 @@ Namespace ViewModels
                     ' Only Line and Column are built. None cannot reach here because UseAxis2
                     ' excludes it, and any other type throws NotSupportedException.
                     Select Case Me.ChartType2
-                        Case Models.ViewParts.ChartType.Line
+                        Case Models.ViewParts.ChartType.線グラフ
                             newSeries2 = New LineSeries
-                        Case Models.ViewParts.ChartType.Column
+                        Case Models.ViewParts.ChartType.棒グラフ
                             newSeries2 = New ColumnSeries
                         Case Else
                             Throw New NotSupportedException("Not Supported Chart Type.")
@@ -345,9 +345,9 @@ Namespace ViewModels
                     ' DependentRangeAxis is set through the concrete series type because the
                     ' variable is typed as DataPointSeries, which does not declare it.
                     Select Case Me.ChartType2
-                        Case Models.ViewParts.ChartType.Line
+                        Case Models.ViewParts.ChartType.線グラフ
                             CType(newSeries2, LineSeries).DependentRangeAxis = ys2
-                        Case Models.ViewParts.ChartType.Column
+                        Case Models.ViewParts.ChartType.棒グラフ
                             CType(newSeries2, ColumnSeries).DependentRangeAxis = ys2
                     End Select
 

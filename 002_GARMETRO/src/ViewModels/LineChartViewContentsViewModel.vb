@@ -172,15 +172,15 @@ Namespace ViewModels
             axis.SetResourceReference(FrameworkElement.StyleProperty, "ChartLinearAxisStyle")
 
             'バインディングで設定
-            axis.SetBinding(DataVisualization.Charting.LinearAxis.MaximumProperty, New Data.Binding With {
+            axis.SetBinding(DataVisualization.Charting.LinearAxis.MaximumProperty, New System.Windows.Data.Binding With {
                  .Path = New PropertyPath("MaximumBindSetting.DefaultValue"),
-                 .Mode = Data.BindingMode.OneWay
+                 .Mode = System.Windows.Data.BindingMode.OneWay
              })
             ' One-way bindings re-read the limits whenever the wrapper raises PropertyChanged for
             ' DefaultValue, so the preview axis can follow edits without the chart being rebuilt.
-            axis.SetBinding(DataVisualization.Charting.LinearAxis.MinimumProperty, New Data.Binding With {
+            axis.SetBinding(DataVisualization.Charting.LinearAxis.MinimumProperty, New System.Windows.Data.Binding With {
                 .Path = New PropertyPath("MinimumBindSetting.DefaultValue"),
-                .Mode = Data.BindingMode.OneWay
+                .Mode = System.Windows.Data.BindingMode.OneWay
             })
 
             ' Assigning the axis as DependentRangeAxis makes the series plot its Y values on this
@@ -199,15 +199,15 @@ Namespace ViewModels
             charting.Series.Add(lineSeries)
 
             'コントロール初期化時にはまだバインド設定のデフォルト値にアクセスできない
-            charting.SetBinding(Control.FontSizeProperty, New Data.Binding With {
+            charting.SetBinding(Control.FontSizeProperty, New System.Windows.Data.Binding With {
                 .Path = New PropertyPath("FontSizeBindSetting.DefaultValue"),
-                .Mode = Data.BindingMode.OneWay
+                .Mode = System.Windows.Data.BindingMode.OneWay
             })
             ' Foreground needs a Brush, but the setting holds a Media.Color, so the converter
             ' turns one into the other on every update.
-            charting.SetBinding(Control.ForegroundProperty, New Data.Binding With {
+            charting.SetBinding(Control.ForegroundProperty, New System.Windows.Data.Binding With {
                 .Path = New PropertyPath("ForegroundBindSetting.DefaultValue"),
-                .Mode = Data.BindingMode.OneWay,
+                .Mode = System.Windows.Data.BindingMode.OneWay,
                 .Converter = New Data.ColorToBrushConverter
             })
 

@@ -72,23 +72,23 @@ Public Class MainWindowViewModel
                 Dim trialDestinationPath = Usecases.ApplicationPathService.GetTrialRecreatePath
                 ' Overwrite is enabled so a copy left by an earlier run is replaced. The copy is
                 ' made before the context is switched to the sample data.
-                IO.File.Copy(trialSourcePath, trialDestinationPath, True)
+                System.IO.File.Copy(trialSourcePath, trialDestinationPath, True)
 
                 'サンプルデータ
-                Dim trialfolder As String = IO.Path.Combine(My.Application.Info.DirectoryPath, My.Settings.SampleDataPath)
+                Dim trialfolder As String = System.IO.Path.Combine(My.Application.Info.DirectoryPath, My.Settings.SampleDataPath)
                 ' The view datastore is switched to the sample folder before resources are read
                 ' and repointed below.
                 Services.ViewDatastoreService.ReplaceContext(trialfolder)
 
                 'サンプルファイル
-                Dim stmpFileFolder As String = IO.Path.Combine(My.Application.Info.DirectoryPath, My.Settings.SampleFilePath)
-                Dim trialFiles As IEnumerable(Of IO.FileInfo) = IO.Directory.GetFiles(stmpFileFolder) _
-                    .Select(Function(c) New IO.FileInfo(c))
+                Dim stmpFileFolder As String = System.IO.Path.Combine(My.Application.Info.DirectoryPath, My.Settings.SampleFilePath)
+                Dim trialFiles As IEnumerable(Of System.IO.FileInfo) = System.IO.Directory.GetFiles(stmpFileFolder) _
+                    .Select(Function(c) New System.IO.FileInfo(c))
                 Dim resources = Services.ResourceDatastoreService.GetResources
                 For Each trialFile In trialFiles
                     Dim trialSourceFile = trialFile.FullName
-                    Dim trialDestinationFile = IO.Path.Combine(Usecases.ApplicationPathService.GetSamplesPath, trialFile.Name)
-                    IO.File.Copy(trialSourceFile, trialDestinationFile, True)
+                    Dim trialDestinationFile = System.IO.Path.Combine(Usecases.ApplicationPathService.GetSamplesPath, trialFile.Name)
+                    System.IO.File.Copy(trialSourceFile, trialDestinationFile, True)
                     ' Matching is by substring on the file name, and the first hit wins. For
                     ' example, a resource path ending in "\logo.png" matches the sample file
                     ' "logo.png".

@@ -21,7 +21,7 @@ Public Class OneContentsViewPartsViewModel
         g.Height = Height
         g.HorizontalAlignment = HorizontalAlignment.Left
         g.VerticalAlignment = VerticalAlignment.Top
-        For Each viewContent In ViewContents.Where(Function(vc) vc.ViewContentsType <> Models.ViewContents.ViewContentsTypes.Slide)
+        For Each viewContent In ViewContents
             Dim el = viewContent.CreateFrameworkElement()
             ' These bindings replace the fixed sizes that SetBaseValue wrote, so each element
             ' follows the Width and Height of whatever DataContext it resolves against.

@@ -49,7 +49,7 @@ Namespace ViewModels
 
             ' Earlier operations capture an earlier part and its wrappers, so replaying them here
             ' would change the wrong objects.
-            UndoRedoService.Clear()
+            Services.UndoRedoService.Clear()
             ' Dropping the cache before Parts is assigned matters: the Parts setter raises
             ' ContentsList, and the getter then rebuilds the wrappers from the new part's items
             ' rather than returning the old ones.
@@ -155,7 +155,7 @@ Namespace ViewModels
                     ' The old and new values are recorded against the part and the property name;
                     ' the callback only raises the change notice so the grid re-reads the value
                     ' when the service calls it.
-                    UndoRedoService.AddOperation(New Operation(Of String)(Parts, "Title",
+                    Services.UndoRedoService.AddOperation(New Operation(Of String)(Parts, "Title",
                         Parts.Title, value,
                         Sub()
                             RaisePropertyChanged("Title")
@@ -185,7 +185,7 @@ Namespace ViewModels
             End Get
             Set(value As String)
                 If Parts.Memo <> value Then
-                    UndoRedoService.AddOperation(New Operation(Of String)(Parts, "Memo",
+                    Services.UndoRedoService.AddOperation(New Operation(Of String)(Parts, "Memo",
                         Parts.Memo, value,
                         Sub()
                             RaisePropertyChanged("Memo")
@@ -214,7 +214,7 @@ Namespace ViewModels
                 ' Same pattern as Title: compare, record the old and new value, write to the
                 ' model, then mark the screen changed.
                 If Parts.Width <> value Then
-                    UndoRedoService.AddOperation(New Operation(Of Integer)(Parts, "Width",
+                    Services.UndoRedoService.AddOperation(New Operation(Of Integer)(Parts, "Width",
                            Parts.Width, value,
                            Sub()
                                RaisePropertyChanged("Width")
@@ -240,7 +240,7 @@ Namespace ViewModels
             End Get
             Set(value As Integer)
                 If Parts.Height <> value Then
-                    UndoRedoService.AddOperation(New Operation(Of Integer)(Parts, "Height",
+                    Services.UndoRedoService.AddOperation(New Operation(Of Integer)(Parts, "Height",
                         Parts.Height, value,
                         Sub()
                             RaisePropertyChanged("Height")
@@ -322,7 +322,7 @@ Namespace ViewModels
                                 ' Undo removes the item from both the model and the wrapper list;
                                 ' redo puts the same instances back. Both refresh the stepping
                                 ' commands, whose availability depends on the item count.
-                                UndoRedoService.AddOperation(
+                                Services.UndoRedoService.AddOperation(
                                     New Operation(Sub()
 
                                                       Parts.RemoveContents(target.Contents)
@@ -346,7 +346,7 @@ Namespace ViewModels
 
                     _ContextItems.Add(New AddContextItemViewModel(Of Contents.ContentsTypes)(My.Resources.Resources.AddText, Contents.ContentsTypes.Text, Act))
                     _ContextItems.Add(New AddContextItemViewModel(Of Contents.ContentsTypes)(My.Resources.Resources.AddRectangle, Contents.ContentsTypes.Rectangle, Act))
-                    _ContextItems.Add(New AddContextItemViewModel(Of Contents.ContentsTypes)(My.Resources.Resources.AddCircle, Contents.ContentsTypes.Ellipse, Act))
+                    _ContextItems.Add(New AddContextItemViewModel(Of Contents.ContentsTypes)(My.Resources.Resources.AddCircle, Contents.ContentsTypes.Circle, Act))
                     _ContextItems.Add(New AddContextItemViewModel(Of Contents.ContentsTypes)(My.Resources.Resources.AddImage, Contents.ContentsTypes.Image, Act))
                     _ContextItems.Add(New AddContextItemViewModel(Of Contents.ContentsTypes)(My.Resources.Resources.AddLineChart, Contents.ContentsTypes.LineChart, Act))
                     _ContextItems.Add(New AddContextItemViewModel(Of Contents.ContentsTypes)(My.Resources.Resources.AddBarChart, Contents.ContentsTypes.BarChart, Act))
@@ -446,8 +446,8 @@ Namespace ViewModels
 
             ' Inserts or updates the part as a one-element array, then commits the pending
             ' changes.
-            PartsDatastoreService.InsertOrUpdateParts({Parts})
-            PartsDatastoreService.SaveChanges()
+            Services.PartsDatastoreService.InsertOrUpdateParts({Parts})
+            Services.PartsDatastoreService.SaveChanges()
 
             ' Cleared before navigating, so OnNavigatingFrom does not ask about discarding changes
             ' that were just saved.
@@ -488,8 +488,8 @@ Namespace ViewModels
                     ' ahead.
                     Case MessageBoxResult.Yes
                         IsChanged = False
-                        UndoRedoService.Clear()
-                        PartsDatastoreService.RejectChanges()
+                        Services.UndoRedoService.Clear()
+                        Services.PartsDatastoreService.RejectChanges()
                     Case MessageBoxResult.No
                         ' No keeps the user on this page by cancelling the navigation.
                         e.Cancel = True
@@ -523,8 +523,8 @@ Namespace ViewModels
                 Return
             End If
 
-            PartsDatastoreService.DeleteParts({Parts})
-            PartsDatastoreService.SaveChanges()
+            Services.PartsDatastoreService.DeleteParts({Parts})
+            Services.PartsDatastoreService.SaveChanges()
 
             ' Cleared so the page change below does not trigger the discard prompt.
             IsChanged = False
@@ -658,7 +658,7 @@ Namespace ViewModels
                 ' pattern as adding from the menu.
                 Dim target = SelectedContents
 
-                UndoRedoService.AddOperation(
+                Services.UndoRedoService.AddOperation(
                     New Operation(Sub()
                                       Parts.RemoveContents(target.Contents)
                                       ContentsList.Remove(target)
@@ -707,15 +707,15 @@ Namespace ViewModels
                     ' store, so it stays consistent in all three places.
                     Parts.RemoveContents(target.Contents)
                     ContentsList.Remove(target)
-                    PartsDatastoreService.DeleteContents({target.Contents})
+                    Services.PartsDatastoreService.DeleteContents({target.Contents})
                 Next
 
                 ' Undo first re-adds each item to the data store and then to the model and the
                 ' list, in the original order; redo removes them from all three again.
-                UndoRedoService.AddOperation(
+                Services.UndoRedoService.AddOperation(
                     New Operation(Sub()
                                       For Each target As ContentsViewModelBase In targets
-                                          PartsDatastoreService.ReAddContents({target.Contents})
+                                          Services.PartsDatastoreService.ReAddContents({target.Contents})
                                           Parts.AddContents(target.Contents)
                                           ContentsList.Add(target)
                                       Next
@@ -727,7 +727,7 @@ Namespace ViewModels
                                       For Each target As ContentsViewModelBase In targets
                                           Parts.RemoveContents(target.Contents)
                                           ContentsList.Remove(target)
-                                          PartsDatastoreService.DeleteContents({target.Contents})
+                                          Services.PartsDatastoreService.DeleteContents({target.Contents})
                                       Next
                                       GoBackCommand.RaiseCanExecuteChanged()
                                       GoForwardCommand.RaiseCanExecuteChanged()
@@ -757,14 +757,14 @@ Namespace ViewModels
         ''' Availability simply mirrors the service's own undo command.
         ''' </summary>
         Private Function CanUndo() As Boolean
-            Return UndoRedoService.UndoCommand.CanExecute
+            Return Services.UndoRedoService.UndoCommand.CanExecute
         End Function
 
         Private Sub Undo()
             ' The selection is cleared first, because undoing may remove the selected item from
             ' the list.
             SelectedContents = Nothing
-            UndoRedoService.UndoCommand.Execute()
+            Services.UndoRedoService.UndoCommand.Execute()
             ' Both are refreshed because one undo step can enable redo and disable undo at the
             ' same time.
             UndoCommand.RaiseCanExecuteChanged()
@@ -785,14 +785,14 @@ Namespace ViewModels
         End Property
 
         Private Function CanRedo() As Boolean
-            Return UndoRedoService.RedoCommand.CanExecute
+            Return Services.UndoRedoService.RedoCommand.CanExecute
         End Function
 
         Private Sub Redo()
             ' Cleared for the same reason as in Undo: redoing a delete removes items from the
             ' list.
             SelectedContents = Nothing
-            UndoRedoService.RedoCommand.Execute()
+            Services.UndoRedoService.RedoCommand.Execute()
             UndoCommand.RaiseCanExecuteChanged()
             RedoCommand.RaiseCanExecuteChanged()
         End Sub

@@ -41,7 +41,7 @@ Namespace ViewModels
                 ' DataTable and exposed as its DefaultView; if the service returns Nothing, the
                 ' property stays Nothing and the next read tries again.
                 If IsNothing(_ResourceData) Then
-                    Dim data = ResourceDataDatastoreService.GetResources(Resource, False)
+                    Dim data = Services.ResourceDataDatastoreService.GetResources(Resource, False)
                     If Not IsNothing(data) Then
                         _ResourceData = data.ToDataTable(Nothing, Nothing, "").DefaultView
                     End If

@@ -280,7 +280,7 @@ Namespace ViewModels
 					RaisePropertyChanged()
 					RaisePropertyChanged(NameOf(IsAnyDelimiterType))
 
-					ResourceDatastoreService.DeleteColumnDefinitions(Me.Resource.ColumnDefinitions)
+					Services.ResourceDatastoreService.DeleteColumnDefinitions(Me.Resource.ColumnDefinitions)
 					Me.Resource.ResetColumns()
 					RaisePropertyChanged(NameOf(ColumnDefinitions))
 				End If
@@ -364,7 +364,7 @@ Namespace ViewModels
 					Dim result = ModernDialog.ShowMessage(My.Resources.ConfirmEditCancel, My.Resources.ConfirmDialogTitle, MessageBoxButton.YesNo)
 					If result = MessageBoxResult.Yes Then
 						Me.IsChanged = False
-						ResourceDatastoreService.RejectChanges()
+						Services.ResourceDatastoreService.RejectChanges()
 					ElseIf result = MessageBoxResult.No Then
 						e.Cancel = True
 					End If
@@ -410,8 +410,8 @@ Namespace ViewModels
 		''' what was just saved.
 		''' </summary>
 		Private Sub Save()
-			ResourceDatastoreService.InsertOrUpdateResources({Me.Resource})
-			ResourceDatastoreService.SaveChanges()
+			Services.ResourceDatastoreService.InsertOrUpdateResources({Me.Resource})
+			Services.ResourceDatastoreService.SaveChanges()
 			Me.IsChanged = False
 			NavigationCommands.GoToPage.Execute("/Pages/Resources/Resources.xaml", Nothing)
 		End Sub
@@ -472,7 +472,7 @@ Namespace ViewModels
 		''' values the sample data.
 		''' </summary>
 		Private Sub Read()
-			Dim sampleData = ResourceDataDatastoreService.GetSampleResources(Me.Resource).ToList()
+			Dim sampleData = Services.ResourceDataDatastoreService.GetSampleResources(Me.Resource).ToList()
 			If sampleData.Any = False Then
 				If Me.Resource.DataStoreType = Resource.DataStoreTypes.FileDataStore Then
 					ModernDialog.ShowMessage(My.Resources.FileResourceReadError, My.Resources.ErrorDialogTitle, MessageBoxButton.OK)
@@ -507,14 +507,14 @@ Namespace ViewModels
 						'Mapping先に更新されて存在しないカラムは名前を変更する
 						If mapping.OldColumn <> mapping.NewColumn Then
 							Dim oldColumnDefinitionNotExsists = Me.Resource.ColumnDefinitions.Where(Function(c) mapping.NewColumn = c.ColumnName).FirstOrDefault()
-							ResourceDatastoreService.ChangeColumnDefinitions(oldColumnDefinitionUpdated, oldColumnDefinitionNotExsists)
+							Services.ResourceDatastoreService.ChangeColumnDefinitions(oldColumnDefinitionUpdated, oldColumnDefinitionNotExsists)
 						End If
 					Next
 					'Newカラムに存在しないOldカラムは削除する
 					Dim deleteColumns = oldColumns.Where(Function(x) newColumns.Contains(x) = False).ToList()
 					' The service deletes these definitions before they leave the list, because
 					' the query that selects them reads that same list.
-					ResourceDatastoreService.DeleteColumnDefinitions(Me.Resource.ColumnDefinitions.Where(Function(c) deleteColumns.Contains(c.ColumnName)))
+					Services.ResourceDatastoreService.DeleteColumnDefinitions(Me.Resource.ColumnDefinitions.Where(Function(c) deleteColumns.Contains(c.ColumnName)))
 
 					deleteColumns.ForEach(Function(deleteColumn) Me.Resource.ColumnDefinitions.RemoveAll(Function(c) c.ColumnName = deleteColumn))
 				Else
@@ -576,9 +576,9 @@ Namespace ViewModels
 		Private Sub Delete()
 			Dim result = ModernDialog.ShowMessage(My.Resources.ConfirmDelete, My.Resources.WarningDialogTitle, MessageBoxButton.YesNo)
 			If result <> MessageBoxResult.No Then
-				ResourceDatastoreService.DeleteResources(
+				Services.ResourceDatastoreService.DeleteResources(
 					{Me.Resource})
-				ResourceDatastoreService.SaveChanges()
+				Services.ResourceDatastoreService.SaveChanges()
 				Me.IsChanged = False
 				NavigationCommands.GoToPage.Execute("/Pages/Resources/Resources.xaml", Nothing)
 			End If

@@ -72,7 +72,7 @@ Public Class StackedBarChartViewContentsViewModel
         Dim series As New System.Windows.Controls.DataVisualization.Charting.StackedBarSeries
         Dim axis As New System.Windows.Controls.DataVisualization.Charting.LinearAxis
 
-        Dim d = Models.SampleData.GetStackedChartSampleData
+        Dim d = SampleData.GetStackedChartSampleData
         ' Index i maps each sample item to a definition reading Value{i+1}: item 0 reads Value1
         ' and item 1 reads Value2, while every definition uses Name as its category and the whole
         ' sample list as its items. The query is deferred until the loop below.
@@ -82,7 +82,7 @@ Public Class StackedBarChartViewContentsViewModel
                     New System.Windows.Controls.DataVisualization.Charting.SeriesDefinition With {
                         .DependentValuePath = $"Value{i + 1}",
                         .IndependentValuePath = "Name",
-                        .ItemsSource = Models.SampleData.GetStackedChartSampleData
+                        .ItemsSource = SampleData.GetStackedChartSampleData
                     }
                     ' One shade per sample item, so myBrushs(i) lines up with definition i; fill
                     ' and border share that colour.

@@ -78,7 +78,7 @@ Public Class StackedColumnChartViewContentsViewModel
         Dim series As New System.Windows.Controls.DataVisualization.Charting.StackedColumnSeries
         Dim axis As New System.Windows.Controls.DataVisualization.Charting.LinearAxis
 
-        Dim d = Models.SampleData.GetStackedChartSampleData
+        Dim d = SampleData.GetStackedChartSampleData
         ' One SeriesDefinition per sample item, with index i choosing the property: with three
         ' items the stacks read Value1, Value2 and Value3 of every item, so the item type needs a
         ' ValueN property for each item. Select is deferred, so the definitions are only built as
@@ -89,7 +89,7 @@ Public Class StackedColumnChartViewContentsViewModel
                     New System.Windows.Controls.DataVisualization.Charting.SeriesDefinition With {
                         .DependentValuePath = $"Value{i + 1}",
                         .IndependentValuePath = "Name",
-                        .ItemsSource = Models.SampleData.GetStackedChartSampleData
+                        .ItemsSource = SampleData.GetStackedChartSampleData
                     }
                     ' The palette is sized to the item count so index i gets its own shade, used
                     ' for both fill and border of that definition's points.

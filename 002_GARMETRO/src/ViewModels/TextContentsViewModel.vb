@@ -39,7 +39,7 @@ Namespace ViewModels
                 ' The operation is built before Contents is assigned, so Contents.Text still holds
                 ' the old value here; writing to Contents first would record the new value as both
                 ' old and new, and undo would change nothing.
-                UndoRedoService.AddOperation(
+                Services.UndoRedoService.AddOperation(
                     New Operation(Of String)(Contents, "Text", Contents.Text, value,
                                      Sub() RaisePropertyChanged("Text")), False)
                 Contents.Text = value
@@ -62,7 +62,7 @@ Namespace ViewModels
                 Return Contents.DisplayFormat
             End Get
             Set(value As Models.DisplayFormat)
-                UndoRedoService.AddOperation(
+                Services.UndoRedoService.AddOperation(
                     New Operation(Of Models.DisplayFormat)(Contents, "DisplayFormat", Contents.DisplayFormat,
                                                            value,
                                                            Sub() RaisePropertyChanged("DisplayFormat")), False)
@@ -79,7 +79,7 @@ Namespace ViewModels
                 Return Contents.FontSize
             End Get
             Set(value As Double)
-                UndoRedoService.AddOperation(
+                Services.UndoRedoService.AddOperation(
                     New Operation(Of Double)(Contents, "FontSize", Contents.FontSize, value,
                                              Sub() RaisePropertyChanged("FontSize")), False)
                 Contents.FontSize = value
@@ -100,7 +100,7 @@ Namespace ViewModels
             Set(value As Color)
                 ' Old and new values are both recorded as strings, matching the form that Contents
                 ' stores.
-                UndoRedoService.AddOperation(
+                Services.UndoRedoService.AddOperation(
                     New Operation(Of String)(Contents, "Foreground", Contents.Foreground, value.ToString(),
                                              Sub() RaisePropertyChanged("Foreground")), False)
                 Contents.Foreground = value.ToString()
@@ -121,7 +121,7 @@ Namespace ViewModels
                 ' The name is converted once and reused, so the undo record and the model hold the
                 ' same string.
                 Dim fontStyleString = FontConverter.FontStyleToNameConvert(value)
-                UndoRedoService.AddOperation(
+                Services.UndoRedoService.AddOperation(
                     New Operation(Of String)(Contents, "FontStyle", Contents.FontStyle, fontStyleString,
                                              Sub() RaisePropertyChanged("FontStyle")), False)
                 Contents.FontStyle = fontStyleString
@@ -140,7 +140,7 @@ Namespace ViewModels
             End Get
             Set(value As FontWeight)
                 Dim fontWeightString = FontConverter.FontWeightToNameConvert(value)
-                UndoRedoService.AddOperation(
+                Services.UndoRedoService.AddOperation(
                     New Operation(Of String)(Contents, "FontWeight", Contents.FontWeight, fontWeightString,
                                              Sub() RaisePropertyChanged("FontWeight")), False)
                 Contents.FontWeight = fontWeightString
@@ -158,7 +158,7 @@ Namespace ViewModels
                 Return Contents.TextAlignment
             End Get
             Set(value As TextAlignment)
-                UndoRedoService.AddOperation(New Operation(Of TextAlignment)(Contents, "TextAlignment",
+                Services.UndoRedoService.AddOperation(New Operation(Of TextAlignment)(Contents, "TextAlignment",
                                                                              Contents.TextAlignment, value,
                                                                              Sub() RaisePropertyChanged(
                                                                                  "TextAlignment")), False)
@@ -175,7 +175,7 @@ Namespace ViewModels
                 Return Contents.VerticalAlignment
             End Get
             Set(value As VerticalAlignment)
-                UndoRedoService.AddOperation(New Operation(Of VerticalAlignment)(Contents, "VerticalAlignment",
+                Services.UndoRedoService.AddOperation(New Operation(Of VerticalAlignment)(Contents, "VerticalAlignment",
                                                                                  Contents.VerticalAlignment, value,
                                                                                  Sub() RaisePropertyChanged(
                                                                                      "VerticalAlignment")), False)
@@ -194,7 +194,7 @@ Namespace ViewModels
             End Get
             Set(value As FontFamily)
                 Dim fontFamilyString = FontConverter.FontFamilyToNameConvert(value)
-                UndoRedoService.AddOperation(
+                Services.UndoRedoService.AddOperation(
                     New Operation(Of String)(Contents, "FontFamily", Contents.FontFamily, value.ToString(),
                                              Sub() RaisePropertyChanged("FontFamily")), False)
                 Contents.FontFamily = fontFamilyString
@@ -219,7 +219,7 @@ Namespace ViewModels
                 ' This Operation overload takes explicit undo and redo actions, each of which sets
                 ' the captured value and re-raises notification so the grid and the bound visual
                 ' refresh.
-                UndoRedoService.AddOperation(New Operation(Contents, "MoveAnimation",
+                Services.UndoRedoService.AddOperation(New Operation(Contents, "MoveAnimation",
                                                            Sub()
                                                                Contents.MoveAnimation = beforeMoveAnimation
                                                                RaisePropertyChanged("MoveAnimation")

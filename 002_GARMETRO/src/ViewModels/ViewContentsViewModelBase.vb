@@ -187,11 +187,11 @@ Public MustInherit Class ViewContentsViewModelBase
                                                                            Select Case type
                                                                                Case RotateAnimationTypes.None
                                                                                    sb = Nothing
-                                                                               Case RotateAnimationTypes.Clockwise
+                                                                               Case RotateAnimationTypes.Right
                                                                                    sb = New DoubleAnimation(0, 360, New Duration(TimeSpan.FromSeconds(2))) With {
                                                                                .RepeatBehavior = RepeatBehavior.Forever
                                                                            }
-                                                                               Case RotateAnimationTypes.Counterclockwise
+                                                                               Case RotateAnimationTypes.Left
                                                                                    sb = New DoubleAnimation(360, 0, New Duration(TimeSpan.FromSeconds(2))) With {
                                                                                .RepeatBehavior = RepeatBehavior.Forever
                                                                            }

@@ -316,7 +316,7 @@ Public Class ViewEditViewModel
                 ' Shared handler for every add entry; it receives the part type and the clicked
                 ' location on the canvas.
                 Dim addCommand As Action(Of ViewParts.ViewPartsTypes, Point) = Sub(viewPartsType As ViewParts.ViewPartsTypes, location As Point)
-                                                                                   If viewPartsType = ViewParts.ViewPartsTypes.SelfMadeParts Then
+                                                                                   If viewPartsType = ViewParts.ViewPartsTypes.Parts Then
                                                                                        ''作成済み部品追加
                                                                                        Dim vm = New PartsSelectWindowViewModel()
                                                                                        ' The selection is read right after Raise; when none
@@ -328,7 +328,7 @@ Public Class ViewEditViewModel
                                                                                        ' Choosing the list form of a self-made part turns
                                                                                        ' the type into SelfMadeList. The new part's width
                                                                                        ' and height are copied from the chosen part.
-                                                                                       If vm.IsList Then viewPartsType = ViewParts.ViewPartsTypes.SelfMadeList
+                                                                                       If vm.IsList Then viewPartsType = ViewParts.ViewPartsTypes.PartsList
                                                                                        Me.View.AddViewParts(viewPartsType, CInt(location.Y), CInt(location.X), vm.SelectedParts.Parts.Width, vm.SelectedParts.Parts.Height, vm.SelectedParts.Parts, Nothing)
                                                                                    Else
                                                                                        ' Other types get one tenth of the screen size, and
@@ -390,12 +390,12 @@ Public Class ViewEditViewModel
                 ' nested entry built from the chartItems array. Audio has no entry here;
                 ' OpenAudioSetting creates audio parts.
                 Me._ContextItems = New ObservableSynchronizedCollection(Of AddContextItemViewModel(Of ViewParts.ViewPartsTypes))()
-                Me._ContextItems.Add(New AddContextItemViewModel(Of ViewParts.ViewPartsTypes)(My.Resources.AddSelfMadeParts, ViewParts.ViewPartsTypes.SelfMadeParts, addCommand))
+                Me._ContextItems.Add(New AddContextItemViewModel(Of ViewParts.ViewPartsTypes)(My.Resources.AddSelfMadeParts, ViewParts.ViewPartsTypes.Parts, addCommand))
                 Me._ContextItems.Add(New AddContextItemViewModel(Of ViewParts.ViewPartsTypes)(My.Resources.AddText, ViewParts.ViewPartsTypes.Text, addCommand))
                 Me._ContextItems.Add(New AddContextItemViewModel(Of ViewParts.ViewPartsTypes)(My.Resources.AddRectangle, ViewParts.ViewPartsTypes.Rectangle, addCommand))
-                Me._ContextItems.Add(New AddContextItemViewModel(Of ViewParts.ViewPartsTypes)(My.Resources.AddCircle, ViewParts.ViewPartsTypes.Ellipse, addCommand))
+                Me._ContextItems.Add(New AddContextItemViewModel(Of ViewParts.ViewPartsTypes)(My.Resources.AddCircle, ViewParts.ViewPartsTypes.Circle, addCommand))
                 Me._ContextItems.Add(New AddContextItemViewModel(Of ViewParts.ViewPartsTypes)(My.Resources.AddImage, ViewParts.ViewPartsTypes.Image, addCommand))
-                Me._ContextItems.Add(New AddContextItemViewModel(Of ViewParts.ViewPartsTypes)(My.Resources.AddDatagrid, ViewParts.ViewPartsTypes.List, addCommand))
+                Me._ContextItems.Add(New AddContextItemViewModel(Of ViewParts.ViewPartsTypes)(My.Resources.AddDatagrid, ViewParts.ViewPartsTypes.DataGrid, addCommand))
                 Me._ContextItems.Add(New AddContextItemViewModel(Of ViewParts.ViewPartsTypes)(My.Resources.AddTimelineChart, ViewParts.ViewPartsTypes.TimelineChart, addCommand))
                 Dim chartItems = {
                         New AddContextItemViewModel(Of ViewParts.ViewPartsTypes)(My.Resources.AddBarChart, ViewParts.ViewPartsTypes.BarChart, addCommand),
@@ -407,8 +407,8 @@ Public Class ViewEditViewModel
                     }
                 Me._ContextItems.Add(New AddContextItemViewModel(Of ViewParts.ViewPartsTypes)(My.Resources.AddChart, chartItems))
                 Me._ContextItems.Add(New AddContextItemViewModel(Of ViewParts.ViewPartsTypes)(My.Resources.AddProgressBar, ViewParts.ViewPartsTypes.ProgressBar, addCommand))
-                Me._ContextItems.Add(New AddContextItemViewModel(Of ViewParts.ViewPartsTypes)(My.Resources.AddCameraView, ViewParts.ViewPartsTypes.Camera, addCommand))
-                Me._ContextItems.Add(New AddContextItemViewModel(Of ViewParts.ViewPartsTypes)(My.Resources.AddLinkButton, ViewParts.ViewPartsTypes.Link, addCommand))
+                Me._ContextItems.Add(New AddContextItemViewModel(Of ViewParts.ViewPartsTypes)(My.Resources.AddCameraView, ViewParts.ViewPartsTypes.CameraView, addCommand))
+                Me._ContextItems.Add(New AddContextItemViewModel(Of ViewParts.ViewPartsTypes)(My.Resources.AddLinkButton, ViewParts.ViewPartsTypes.LinkButton, addCommand))
             End If
             Return Me._ContextItems
         End Get

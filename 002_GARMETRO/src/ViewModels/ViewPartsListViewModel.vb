@@ -72,7 +72,7 @@ Namespace ViewModels
 
                 ' ViewParts.Sort is read here as the operation's old value, before the assignment
                 ' below replaces it. The callback supplied only raises the Sort notification.
-                UndoRedoService.AddOperation(New Operation(Of String) _
+                Services.UndoRedoService.AddOperation(New Operation(Of String) _
                                              (ViewParts, "Sort", ViewParts.Sort, value2,
                                              Sub()
                                                  RaisePropertyChanged("Sort")
@@ -100,7 +100,7 @@ Namespace ViewModels
             Set
                 ' Same order as Sort: the old Order value is captured in the operation before the
                 ' model is overwritten.
-                UndoRedoService.AddOperation(New Operation(Of Boolean) _
+                Services.UndoRedoService.AddOperation(New Operation(Of Boolean) _
                                              (ViewParts, "Order", ViewParts.Order, Value,
                                              Sub()
                                                  RaisePropertyChanged("Order")

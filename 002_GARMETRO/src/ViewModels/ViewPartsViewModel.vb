@@ -206,7 +206,7 @@ Namespace ViewModels
                 Dim afterRect = ViewParts.GetRect
                 ' The undo closure sets the old rectangle and raises all four geometry properties,
                 ' because SetRect may change any of them.
-                UndoRedoService.AddOperation(New Operation(ViewParts, "Move",
+                Services.UndoRedoService.AddOperation(New Operation(ViewParts, "Move",
                                              Sub()
                                                  ViewParts.SetRect(beforeRect)
                                                  RaisePropertyChanged("Left")
@@ -258,7 +258,7 @@ Namespace ViewModels
                 Dim beforeRect = ViewParts.GetRect
                 ViewParts.Top = Value
                 Dim afterRect = ViewParts.GetRect
-                UndoRedoService.AddOperation(New Operation(ViewParts, "Move",
+                Services.UndoRedoService.AddOperation(New Operation(ViewParts, "Move",
                                              Sub()
                                                  ViewParts.SetRect(beforeRect)
                                                  RaisePropertyChanged("Left")
@@ -320,7 +320,7 @@ Namespace ViewModels
                 ' Every geometry setter records an operation named "Move" with explicit undo and
                 ' redo closures and True. The scalar setters use Operation(Of T) with the property
                 ' name, old and new values, and False.
-                UndoRedoService.AddOperation(New Operation(ViewParts, "Move",
+                Services.UndoRedoService.AddOperation(New Operation(ViewParts, "Move",
                                                 Sub()
                                                     ViewParts.SetRect(beforeRect)
                                                     RaisePropertyChanged("Left")
@@ -377,7 +377,7 @@ Namespace ViewModels
                         content.SetSize(afterRect.Size)
                     Next
                 End If
-                UndoRedoService.AddOperation(New Operation(ViewParts, "Move",
+                Services.UndoRedoService.AddOperation(New Operation(ViewParts, "Move",
                                             Sub()
                                                 ViewParts.SetRect(beforeRect)
                                                 RaisePropertyChanged("Left")
@@ -425,7 +425,7 @@ Namespace ViewModels
             Set
                 ' The old ZIndex is evaluated as an argument here, before the model is written
                 ' below.
-                UndoRedoService.AddOperation(New Operation(Of Integer) _
+                Services.UndoRedoService.AddOperation(New Operation(Of Integer) _
                                              (ViewParts, "ZIndex", ViewParts.ZIndex, Value,
                                              Sub()
                                                  RaisePropertyChanged("ZIndex")
@@ -450,7 +450,7 @@ Namespace ViewModels
             Set
                 ' Angle changes only the model value. The rotation of a built element follows
                 ' through its "Angle" binding, not through this setter touching the element.
-                UndoRedoService.AddOperation(New Operation(Of Double) _
+                Services.UndoRedoService.AddOperation(New Operation(Of Double) _
                                              (ViewParts, "Angle", ViewParts.Angle, Value,
                                              Sub()
                                                  RaisePropertyChanged("Angle")
@@ -479,7 +479,7 @@ Namespace ViewModels
                 ViewParts.Resource = Value
 
                 '選択済みリソースデータ紐付け（掃除）
-                ViewDatastoreService.DeleteUniqueKeys(ViewParts.UniqueKey)
+                Services.ViewDatastoreService.DeleteUniqueKeys(ViewParts.UniqueKey)
                 ' DeleteUniqueKeys receives the key list the model holds before
                 ' SetUniqueKey(Value) is called. That way the old resource's keys are cleaned out
                 ' before keys for the new resource are set.
@@ -547,9 +547,8 @@ Namespace ViewModels
             ret.HorizontalAlignment = HorizontalAlignment.Left
             ret.VerticalAlignment = VerticalAlignment.Top
 
-            ' Contents of type EllipseGeometry are left out of the canvas. Every other content
-            ' adds the element returned by its own CreateFrameworkElement.
-            For Each viewContent In ViewContents.Where(Function(c) (c.ViewContentsType = Models.ViewContents.ViewContentsTypes.EllipseGeometry) = False)
+            ' Every content adds the element returned by its own CreateFrameworkElement.
+            For Each viewContent In ViewContents
                 ret.Children.Add(viewContent.CreateFrameworkElement())
             Next
 

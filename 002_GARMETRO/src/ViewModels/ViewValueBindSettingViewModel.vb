@@ -45,7 +45,7 @@ Namespace ViewModels
             Set(value As T)
                 ' The old string is captured into the undo operation before the assignment below
                 ' overwrites it.
-                UndoRedoService.AddOperation(New Operation(Of String)(BindSetting,
+                Services.UndoRedoService.AddOperation(New Operation(Of String)(BindSetting,
                                                            NameOf(BindSetting.DefaultValue),
                                                            BindSetting.DefaultValue,
                                                            value.ToString(),

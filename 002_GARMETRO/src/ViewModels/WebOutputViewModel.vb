@@ -399,7 +399,7 @@ Public Class WebOutputViewModel
         RaisePropertyChanged(NameOf(IsInstall))
         RaisePropertyChanged(NameOf(ServiceStatus))
     End Sub
-    Private Sub InstallResultNotify(result As Services.WebInstallationService.InstallResult)
+    Private Sub InstallResultNotify(result As WebInstallationService.InstallResult)
         Select Case result
             Case Services.WebInstallationService.InstallResult.Complete
                 ModernDialog.ShowMessage(My.Resources.InstallCompleted, My.Resources.Notice, MessageBoxButton.OK)

@@ -1965,5 +1965,29 @@ Namespace My.Resources
                 Return ResourceManager.GetString("ZIndex", resourceCulture)
             End Get
         End Property
+        
+        Public ReadOnly Property ColumnName() As String
+            Get
+                Return ResourceManager.GetString("ColumnName", resourceCulture)
+            End Get
+        End Property
+        
+        Public ReadOnly Property Key() As String
+            Get
+                Return ResourceManager.GetString("Key", resourceCulture)
+            End Get
+        End Property
+        
+        Public ReadOnly Property SampleData() As String
+            Get
+                Return ResourceManager.GetString("SampleData", resourceCulture)
+            End Get
+        End Property
+        
+        Public ReadOnly Property Setting() As String
+            Get
+                Return ResourceManager.GetString("Setting", resourceCulture)
+            End Get
+        End Property
     End Module
 End Namespace
