@@ -166,4 +166,46 @@ Public Class DataLayerTests
         Assert.Equal(2, New ResourceDatastoreService().GetResources().Count(Function(c) c.Title = "Sales"))
         Assert.Equal(2, New ViewDatastoreService().GetViews().Count(Function(c) c.ViewParts.Count = 1))
     End Sub
+    <Fact>
+    Public Sub AutoViewsKeepTheirViewsInOrderAndAreDeleted()
+        Dim view = Models.View.Create()
+        view.Title = "Board"
+        Call New ViewDatastoreService().InsertOrUpdateViews({view})
+        Dim lobby = AutoView.Create()
+        lobby.Title = "Lobby"
+        lobby.AddAutoViewConfig(view)
+        lobby.AddAutoViewConfig(view)
+        Dim service = New AutoViewDatastoreService()
+        service.InsertOrUpdateAutoViews({lobby})
+        service.SaveChanges()
+        SettingContext.ClearDbContext()
+
+        Dim stored = New AutoViewDatastoreService().GetAutoView(lobby.ID)
+        Assert.Equal({1, 2}, stored.AutoViewConfigs.Select(Function(c) c.DisplayOrder).OrderBy(Function(c) c))
+        Assert.All(stored.AutoViewConfigs, Sub(c) Assert.Equal("Board", c.View.Title))
+        service = New AutoViewDatastoreService()
+        service.DeleteAutoViews({stored})
+        service.SaveChanges()
+        Assert.Empty(service.GetAutoViews())
+        Assert.Empty(SettingContext.DbContext.AutoViewConfigs)
+    End Sub
+
+    <Fact>
+    Public Sub WebOutputsAreSavedWithTheirAutoViewAndDeleted()
+        Dim lobby = AutoView.Create()
+        lobby.Title = "Lobby"
+        Dim output = AutoOutput.Create()
+        output.AutoView = lobby
+        Dim service = New AutoOutputDatastoreService()
+        service.InsertOrUpdateAutoViews({output})
+        service.SaveChanges()
+        SettingContext.ClearDbContext()
+
+        Dim stored = New AutoOutputDatastoreService().GetAutoOutputs().Single()
+        Assert.Equal("Lobby", stored.AutoView.Title)
+        service = New AutoOutputDatastoreService()
+        service.DeleteAutoOutputs({stored})
+        service.SaveChanges()
+        Assert.Empty(service.GetAutoOutputs())
+    End Sub
 End Class
