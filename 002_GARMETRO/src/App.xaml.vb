@@ -1,7 +1,12 @@
-' App has no code here. ServiceProvider answers only requests for IProvideValueTarget, by
-' returning itself, so a caller can supply a target object and property through SetData before
-' passing it on as an IServiceProvider.
+' App starts the program: it hands Livet the UI dispatcher and migrates the settings database,
+' then StartupUri opens the main window. ServiceProvider answers only requests for
+' IProvideValueTarget, by returning itself, so a caller can supply a target object and property
+' through SetData before passing it on as an IServiceProvider.
 Class App
+    Private Sub App_Startup(sender As Object, e As Windows.StartupEventArgs) Handles Me.Startup
+        Livet.DispatcherHelper.UIDispatcher = Dispatcher
+        Usecases.MigrateService.SetInitializer()
+    End Sub
 End Class
 
 

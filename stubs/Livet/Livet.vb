@@ -4,6 +4,10 @@ Imports System.ComponentModel
 Imports System.Windows.Input
 Imports System.Windows.Threading
 
+<Assembly: Markup.XmlnsDefinition("http://schemas.livet-mvvm.net/2011/wpf", "Livet.Behaviors.Messaging")>
+<Assembly: Markup.XmlnsDefinition("http://schemas.livet-mvvm.net/2011/wpf", "Livet.Messaging")>
+<Assembly: Markup.XmlnsDefinition("http://schemas.livet-mvvm.net/2011/wpf", "Livet.Messaging.IO")>
+
 Namespace Livet
     Public Class NotificationObject
         Implements INotifyPropertyChanged
@@ -164,16 +168,24 @@ Namespace Livet.Messaging
         NewOrActive
     End Enum
 
-    ' Messages go nowhere here: no view listens to this stand-in.
+    ' Hands each message to the views' InteractionMessageTriggers that listen to this messenger.
     Public Class InteractionMessenger
+        Public Event Raised As EventHandler(Of InteractionMessageRaisedEventArgs)
         Public Sub Raise(message As InteractionMessage)
+            RaiseEvent Raised(Me, New InteractionMessageRaisedEventArgs With {.Message = message})
         End Sub
         Public Function RaiseAsync(message As InteractionMessage) As Threading.Tasks.Task
-            Return Threading.Tasks.Task.CompletedTask
+            Return DispatcherHelper.UIDispatcher.InvokeAsync(Sub() Raise(message)).Task
         End Function
         Public Function GetResponse(Of T As InteractionMessage)(message As T) As T
+            Raise(message)
             Return message
         End Function
+    End Class
+
+    Public Class InteractionMessageRaisedEventArgs
+        Inherits EventArgs
+        Public Property Message As InteractionMessage
     End Class
 End Namespace
 
@@ -236,6 +248,124 @@ Namespace Livet.EventListeners
         Public Sub Dispose() Implements IDisposable.Dispose
             RemoveHandler _source.PropertyChanged, _handler
         End Sub
+    End Class
+End Namespace
+
+Namespace Livet.Behaviors.Messaging
+    ' Runs its actions with each message of its key that its messenger raises.
+    Public Class InteractionMessageTrigger
+        Inherits System.Windows.Interactivity.TriggerBase
+        Public Shared ReadOnly MessengerProperty As DependencyProperty = DependencyProperty.Register("Messenger", GetType(Global.Livet.Messaging.InteractionMessenger), GetType(InteractionMessageTrigger),
+            New PropertyMetadata(Nothing, AddressOf OnMessengerChanged))
+        Public Property Messenger As Global.Livet.Messaging.InteractionMessenger
+            Get
+                Return CType(GetValue(MessengerProperty), Global.Livet.Messaging.InteractionMessenger)
+            End Get
+            Set(value As Global.Livet.Messaging.InteractionMessenger)
+                SetValue(MessengerProperty, value)
+            End Set
+        End Property
+        Public Property MessageKey As String
+        Private Shared Sub OnMessengerChanged(d As DependencyObject, e As DependencyPropertyChangedEventArgs)
+            Dim trigger = CType(d, InteractionMessageTrigger)
+            If e.OldValue IsNot Nothing Then RemoveHandler CType(e.OldValue, Global.Livet.Messaging.InteractionMessenger).Raised, AddressOf trigger.OnRaised
+            If e.NewValue IsNot Nothing Then AddHandler CType(e.NewValue, Global.Livet.Messaging.InteractionMessenger).Raised, AddressOf trigger.OnRaised
+        End Sub
+        Private Sub OnRaised(sender As Object, e As Global.Livet.Messaging.InteractionMessageRaisedEventArgs)
+            If e.Message.MessageKey = MessageKey Then InvokeActions(e.Message)
+        End Sub
+        Protected Overrides Function CreateInstanceCore() As Freezable
+            Return New InteractionMessageTrigger()
+        End Function
+    End Class
+
+    ' Opens a window of WindowType on the message's view model; Modal waits and gives the result.
+    Public Class TransitionInteractionMessageAction
+        Inherits System.Windows.Interactivity.TriggerAction
+        Public Property WindowType As Type
+        Public Property Mode As Global.Livet.Messaging.TransitionMode
+        Protected Overrides Sub Invoke(parameter As Object)
+            Dim message = CType(parameter, Global.Livet.Messaging.TransitionMessage)
+            Dim target = CType(Activator.CreateInstance(If(message.WindowType, WindowType)), Window)
+            If message.TransitionViewModel IsNot Nothing Then target.DataContext = message.TransitionViewModel
+            target.Owner = Window.GetWindow(AssociatedObjectBase)
+            If If(message.Mode = Global.Livet.Messaging.TransitionMode.UnKnown, Mode, message.Mode) = Global.Livet.Messaging.TransitionMode.Modal Then
+                message.Response = target.ShowDialog()
+            Else
+                target.Show()
+            End If
+        End Sub
+        Protected Overrides Function CreateInstanceCore() As Freezable
+            Return New TransitionInteractionMessageAction()
+        End Function
+    End Class
+
+    ' Closes the window that holds the element.
+    Public Class WindowInteractionMessageAction
+        Inherits System.Windows.Interactivity.TriggerAction
+        Protected Overrides Sub Invoke(parameter As Object)
+            Window.GetWindow(AssociatedObjectBase).Close()
+        End Sub
+        Protected Overrides Function CreateInstanceCore() As Freezable
+            Return New WindowInteractionMessageAction()
+        End Function
+    End Class
+
+    ' A message given in the view itself, with the command that gets it back once answered.
+    <Markup.ContentProperty("Message")>
+    Public Class DirectInteractionMessage
+        Inherits Freezable
+        Public Shared ReadOnly CallbackCommandProperty As DependencyProperty = DependencyProperty.Register("CallbackCommand", GetType(ICommand), GetType(DirectInteractionMessage))
+        Public Property CallbackCommand As ICommand
+            Get
+                Return CType(GetValue(CallbackCommandProperty), ICommand)
+            End Get
+            Set(value As ICommand)
+                SetValue(CallbackCommandProperty, value)
+            End Set
+        End Property
+        Public Property Message As Global.Livet.Messaging.InteractionMessage
+        Protected Overrides Function CreateInstanceCore() As Freezable
+            Return New DirectInteractionMessage()
+        End Function
+    End Class
+
+    ' Shows a file dialog for a file selection message, raised or direct, and sets its Response
+    ' to the chosen files, or Nothing when cancelled.
+    <Markup.ContentProperty("DirectInteractionMessage")>
+    Public MustInherit Class FileDialogInteractionMessageAction
+        Inherits System.Windows.Interactivity.TriggerAction
+        Public Property DirectInteractionMessage As DirectInteractionMessage
+        Protected MustOverride Function CreateDialog(message As Global.Livet.Messaging.InteractionMessage) As Microsoft.Win32.FileDialog
+        Protected Overrides Sub Invoke(parameter As Object)
+            Dim message = If(TryCast(parameter, Global.Livet.Messaging.InteractionMessage), DirectInteractionMessage?.Message)
+            Dim dialog = CreateDialog(message)
+            Dim files = If(dialog.ShowDialog(Window.GetWindow(AssociatedObjectBase)) = True, dialog.FileNames, Nothing)
+            CallByName(message, "Response", CallType.Set, files)
+            If DirectInteractionMessage?.CallbackCommand IsNot Nothing Then DirectInteractionMessage.CallbackCommand.Execute(message)
+        End Sub
+    End Class
+
+    Public Class OpenFileDialogInteractionMessageAction
+        Inherits FileDialogInteractionMessageAction
+        Protected Overrides Function CreateDialog(message As Global.Livet.Messaging.InteractionMessage) As Microsoft.Win32.FileDialog
+            Dim m = CType(message, Global.Livet.Messaging.IO.OpeningFileSelectionMessage)
+            Return New Microsoft.Win32.OpenFileDialog With {.Title = m.Title, .Filter = m.Filter, .FileName = m.FileName, .InitialDirectory = m.InitialDirectory, .Multiselect = m.MultiSelect}
+        End Function
+        Protected Overrides Function CreateInstanceCore() As Freezable
+            Return New OpenFileDialogInteractionMessageAction()
+        End Function
+    End Class
+
+    Public Class SaveFileDialogInteractionMessageAction
+        Inherits FileDialogInteractionMessageAction
+        Protected Overrides Function CreateDialog(message As Global.Livet.Messaging.InteractionMessage) As Microsoft.Win32.FileDialog
+            Dim m = CType(message, Global.Livet.Messaging.IO.SavingFileSelectionMessage)
+            Return New Microsoft.Win32.SaveFileDialog With {.Title = m.Title, .Filter = m.Filter, .FileName = m.FileName, .InitialDirectory = m.InitialDirectory}
+        End Function
+        Protected Overrides Function CreateInstanceCore() As Freezable
+            Return New SaveFileDialogInteractionMessageAction()
+        End Function
     End Class
 End Namespace
 
