@@ -208,4 +208,13 @@ Public Class DataLayerTests
         service.SaveChanges()
         Assert.Empty(service.GetAutoOutputs())
     End Sub
+    <Fact>
+    Public Sub TheTrialSampleDataOpensAsTheSettings()
+        Dim contents = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Contents", "Sample")
+        Call New ViewDatastoreService().ReplaceContext(Path.Combine(contents, "SampleData"))
+
+        Dim sample = New ResourceDatastoreService().GetResources().Single()
+        Assert.True(File.Exists(Path.Combine(contents, "Resource", sample.FilePath)))
+        Assert.Same(sample, New ViewDatastoreService().GetViews().Single().ViewParts.Single().Resource)
+    End Sub
 End Class

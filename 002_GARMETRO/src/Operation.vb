@@ -31,11 +31,11 @@ Partial Public Class Operation
     Public Property CombineOperations As New List(Of Operation)
 
     Public Sub CombineOperation(ByVal addOpe As Operation)
-        Dim continuityOpe As Operation = CombineOperations.LastOrDefault(Function(c) c.TargetEquals(addOpe))
+        Dim continuityOpe As Operation = If(TargetEquals(addOpe), Me, CombineOperations.LastOrDefault(Function(c) c.TargetEquals(addOpe)))
         If Not IsNothing(continuityOpe) Then
-            ' A repeat on the same entity and property keeps the earlier undo action but takes the
-            ' newer redo action. Undo therefore returns to the oldest value and redo to the
-            ' newest.
+            ' A repeat on the same entity and property, as this entry or a merged one, keeps the
+            ' earlier undo action but takes the newer redo action. Undo therefore returns to the
+            ' oldest value and redo to the newest.
             continuityOpe.RedoAction = addOpe.RedoAction
         Else
             CombineOperations.Add(addOpe)
