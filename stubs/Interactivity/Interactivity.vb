@@ -119,19 +119,50 @@ Namespace System.Windows.Interactivity
         End Function
     End Class
 
-    ' Runs its actions when the associated object raises the named routed event.
+    ' Runs its actions when the associated object raises the named event.
     Public Class EventTrigger
         Inherits TriggerBase
         Public Property EventName As String
         Protected Overrides Sub OnAttached()
             MyBase.OnAttached()
-            Dim element = TryCast(AssociatedObjectBase, UIElement)
-            If element Is Nothing OrElse String.IsNullOrEmpty(EventName) Then Return
-            Dim routedEvent = EventManager.GetRoutedEvents().FirstOrDefault(Function(r) r.Name = EventName AndAlso r.OwnerType.IsInstanceOfType(element))
-            If routedEvent IsNot Nothing Then element.AddHandler(routedEvent, New RoutedEventHandler(Sub(s, e) InvokeActions(e)))
+            Dim info = If(String.IsNullOrEmpty(EventName), Nothing, AssociatedObjectBase.GetType().GetEvent(EventName))
+            If info Is Nothing Then Return
+            info.AddEventHandler(AssociatedObjectBase, [Delegate].CreateDelegate(info.EventHandlerType, Me, GetType(EventTrigger).GetMethod(NameOf(OnEvent), Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)))
+        End Sub
+        Private Sub OnEvent(sender As Object, e As EventArgs)
+            InvokeActions(e)
         End Sub
         Protected Overrides Function CreateInstanceCore() As Freezable
             Return New EventTrigger()
+        End Function
+    End Class
+
+    ' Runs Command with CommandParameter.
+    Public Class InvokeCommandAction
+        Inherits TriggerAction
+        Public Shared ReadOnly CommandProperty As DependencyProperty = DependencyProperty.Register("Command", GetType(Input.ICommand), GetType(InvokeCommandAction))
+        Public Shared ReadOnly CommandParameterProperty As DependencyProperty = DependencyProperty.Register("CommandParameter", GetType(Object), GetType(InvokeCommandAction))
+        Public Property Command As Input.ICommand
+            Get
+                Return CType(GetValue(CommandProperty), Input.ICommand)
+            End Get
+            Set(value As Input.ICommand)
+                SetValue(CommandProperty, value)
+            End Set
+        End Property
+        Public Property CommandParameter As Object
+            Get
+                Return GetValue(CommandParameterProperty)
+            End Get
+            Set(value As Object)
+                SetValue(CommandParameterProperty, value)
+            End Set
+        End Property
+        Protected Overrides Sub Invoke(parameter As Object)
+            If Command IsNot Nothing AndAlso Command.CanExecute(CommandParameter) Then Command.Execute(CommandParameter)
+        End Sub
+        Protected Overrides Function CreateInstanceCore() As Freezable
+            Return New InvokeCommandAction()
         End Function
     End Class
 

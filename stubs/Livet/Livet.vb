@@ -252,7 +252,7 @@ Namespace Livet.EventListeners
 End Namespace
 
 Namespace Livet.Behaviors.Messaging
-    ' Runs its actions with each message of its key that its messenger raises.
+    ' Runs its actions, on the UI thread, with each message of its key that its messenger raises.
     Public Class InteractionMessageTrigger
         Inherits System.Windows.Interactivity.TriggerBase
         Public Shared ReadOnly MessengerProperty As DependencyProperty = DependencyProperty.Register("Messenger", GetType(Global.Livet.Messaging.InteractionMessenger), GetType(InteractionMessageTrigger),
@@ -272,7 +272,7 @@ Namespace Livet.Behaviors.Messaging
             If e.NewValue IsNot Nothing Then AddHandler CType(e.NewValue, Global.Livet.Messaging.InteractionMessenger).Raised, AddressOf trigger.OnRaised
         End Sub
         Private Sub OnRaised(sender As Object, e As Global.Livet.Messaging.InteractionMessageRaisedEventArgs)
-            If e.Message.MessageKey = MessageKey Then InvokeActions(e.Message)
+            If e.Message.MessageKey = MessageKey Then Dispatcher.Invoke(Sub() InvokeActions(e.Message))
         End Sub
         Protected Overrides Function CreateInstanceCore() As Freezable
             Return New InteractionMessageTrigger()
