@@ -341,7 +341,7 @@ Namespace Livet.Behaviors.Messaging
             Dim message = If(TryCast(parameter, Global.Livet.Messaging.InteractionMessage), DirectInteractionMessage?.Message)
             Dim dialog = CreateDialog(message)
             Dim files = If(dialog.ShowDialog(Window.GetWindow(AssociatedObjectBase)) = True, dialog.FileNames, Nothing)
-            CallByName(message, "Response", CallType.Set, files)
+            CType(message, Global.Livet.Messaging.ResponsiveInteractionMessage(Of String())).Response = files
             If DirectInteractionMessage?.CallbackCommand IsNot Nothing Then DirectInteractionMessage.CallbackCommand.Execute(message)
         End Sub
     End Class
