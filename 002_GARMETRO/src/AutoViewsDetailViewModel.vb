@@ -179,10 +179,11 @@ Public Class AutoViewsDetailViewModel
         Finally
             ' Runs on success and on failure; startup is still Nothing if shell.CreateShortcut
             ' threw, so only the shell is released in that case.
-            If Not IsNothing(startup) Then
+            ' Only COM objects are released; a shell object that is not one has nothing to release.
+            If Not IsNothing(startup) AndAlso System.Runtime.InteropServices.Marshal.IsComObject(startup) Then
                 System.Runtime.InteropServices.Marshal.FinalReleaseComObject(startup)
             End If
-            System.Runtime.InteropServices.Marshal.FinalReleaseComObject(shell)
+            If System.Runtime.InteropServices.Marshal.IsComObject(shell) Then System.Runtime.InteropServices.Marshal.FinalReleaseComObject(shell)
         End Try
     End Sub
 

@@ -101,7 +101,19 @@ Namespace System.Windows.Interactivity
     <ContentProperty("Actions")>
     Public MustInherit Class TriggerBase
         Inherits AttachableBase
-        Public ReadOnly Property Actions As New TriggerActionCollection()
+        ' The collection is held in a dependency property, so that the actions inherit the
+        ' element's DataContext and names for their bindings.
+        Private Shared ReadOnly ActionsProperty As DependencyProperty = DependencyProperty.Register("ShadowActions", GetType(TriggerActionCollection), GetType(TriggerBase))
+        Public ReadOnly Property Actions As TriggerActionCollection
+            Get
+                Dim value = CType(GetValue(ActionsProperty), TriggerActionCollection)
+                If value Is Nothing Then
+                    value = New TriggerActionCollection()
+                    SetValue(ActionsProperty, value)
+                End If
+                Return value
+            End Get
+        End Property
         Protected Overrides Sub OnAttached()
             Actions.AttachTo(AssociatedObjectBase)
         End Sub

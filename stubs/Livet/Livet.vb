@@ -335,7 +335,16 @@ Namespace Livet.Behaviors.Messaging
     <Markup.ContentProperty("DirectInteractionMessage")>
     Public MustInherit Class FileDialogInteractionMessageAction
         Inherits System.Windows.Interactivity.TriggerAction
+        ' A dependency property, so that the message's CallbackCommand binding reaches the element's DataContext.
+        Public Shared ReadOnly DirectInteractionMessageProperty As DependencyProperty = DependencyProperty.Register("DirectInteractionMessage", GetType(DirectInteractionMessage), GetType(FileDialogInteractionMessageAction))
         Public Property DirectInteractionMessage As DirectInteractionMessage
+            Get
+                Return CType(GetValue(DirectInteractionMessageProperty), DirectInteractionMessage)
+            End Get
+            Set(value As DirectInteractionMessage)
+                SetValue(DirectInteractionMessageProperty, value)
+            End Set
+        End Property
         Protected MustOverride Function CreateDialog(message As Global.Livet.Messaging.InteractionMessage) As Microsoft.Win32.FileDialog
         Protected Overrides Sub Invoke(parameter As Object)
             Dim message = If(TryCast(parameter, Global.Livet.Messaging.InteractionMessage), DirectInteractionMessage?.Message)

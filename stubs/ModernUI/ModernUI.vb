@@ -116,7 +116,9 @@ End Namespace
 Namespace FirstFloor.ModernUI.Windows.Controls
     ' A plain window. GoToPage loads the page named by its parameter into the window's content,
     ' calling the IContent members of the pages left and entered.
-    ' With menu link groups, the window shows one button per link above the page it navigates to.
+    ' With menu link groups or title links, the window shows one button per link above the page it
+    ' navigates to, which it holds in a frame. A navigation is first handed to the page being left,
+    ' with that frame, and goes no further when the page cancels it.
     Public Class ModernWindow
         Inherits Window
         Public Sub New()
@@ -125,13 +127,14 @@ Namespace FirstFloor.ModernUI.Windows.Controls
         End Sub
 
         Public ReadOnly Property MenuLinkGroups As New Presentation.LinkGroupCollection()
+        Public ReadOnly Property TitleLinks As New Presentation.LinkCollection()
         Public Property ContentSource As Uri
         Private ReadOnly PageHost As New ContentControl()
 
         Private Sub OnLoaded(sender As Object, e As RoutedEventArgs)
-            If Not MenuLinkGroups.Any() Then Return
+            If Not HasLinks Then Return
             Dim menu As New WrapPanel()
-            For Each link In MenuLinkGroups.SelectMany(Function(g) g.Links)
+            For Each link In MenuLinkGroups.SelectMany(Function(g) g.Links).Concat(TitleLinks)
                 menu.Children.Add(New Button With {.Content = link.DisplayName, .Command = System.Windows.Input.NavigationCommands.GoToPage, .CommandParameter = link.Source})
             Next
             Dim panel As New DockPanel()
@@ -142,19 +145,26 @@ Namespace FirstFloor.ModernUI.Windows.Controls
             If ContentSource IsNot Nothing Then System.Windows.Input.NavigationCommands.GoToPage.Execute(ContentSource, Me)
         End Sub
 
+        Private ReadOnly Property HasLinks As Boolean
+            Get
+                Return MenuLinkGroups.Any() OrElse TitleLinks.Any()
+            End Get
+        End Property
+
         Private Sub OnGoToPage(sender As Object, e As ExecutedRoutedEventArgs)
             Dim source = TryCast(e.Parameter, Uri)
             If source Is Nothing AndAlso e.Parameter IsNot Nothing Then source = New Uri(e.Parameter.ToString(), UriKind.RelativeOrAbsolute)
             If source Is Nothing Then Return
-            Dim oldPage = TryCast(If(MenuLinkGroups.Any(), PageHost.Content, Content), IContent)
+            Dim frame As ContentControl = If(HasLinks, PageHost, Me)
+            Dim oldPage = TryCast(frame.Content, IContent)
             If oldPage IsNot Nothing Then
-                Dim cancelArgs As New Navigation.NavigatingCancelEventArgs With {.Frame = Me, .Source = source}
+                Dim cancelArgs As New Navigation.NavigatingCancelEventArgs With {.Frame = frame, .Source = source}
                 oldPage.OnNavigatingFrom(cancelArgs)
                 If cancelArgs.Cancel Then Return
             End If
             Dim page = Application.LoadComponent(New Uri(source.OriginalString, UriKind.Relative))
-            If MenuLinkGroups.Any() Then PageHost.Content = page Else Content = page
-            Dim args As New Navigation.NavigationEventArgs With {.Frame = Me, .Source = source, .Content = page}
+            frame.Content = page
+            Dim args As New Navigation.NavigationEventArgs With {.Frame = frame, .Source = source, .Content = page}
             If oldPage IsNot Nothing Then oldPage.OnNavigatedFrom(args)
             Dim newPage = TryCast(page, IContent)
             If newPage IsNot Nothing Then newPage.OnNavigatedTo(args)
