@@ -1,6 +1,6 @@
 ' Turns a ViewContents record into the display-time view model for its ViewContentsType. There is
-' one class for each of fifteen types, covering text, image, shapes, data grid, six chart kinds
-' plus the timeline chart, progress bar, camera and link button. Camera, link button and timeline
+' one class for each of sixteen types, covering text, image, shapes, data grid, six chart kinds
+' plus the timeline chart, progress bar, camera, link button and audio. Camera, link button and timeline
 ' chart appear only here and not in the editing-side contents factory.
 Imports Models
 Imports GARMETRO.ViewModels
@@ -42,6 +42,8 @@ Public Class DisplayContentsViewModelFactory
                 Return New LinkButtonDisplayContentsViewModel(viewContents)
             Case ViewContents.ViewContentsTypes.TimelineChart
                 Return New TimelineChartDisplayContentsViewModel(viewContents)
+            Case ViewContents.ViewContentsTypes.Audio
+                Return New AudioDisplayContentsViewModel(viewContents)
             Case Else
                 ' Unlike the display-parts factory, an unmapped type is rejected rather than given
                 ' a default view model.

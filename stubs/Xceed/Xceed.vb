@@ -54,6 +54,9 @@ Namespace Xceed.Wpf.Toolkit.PropertyGrid
                 SetValue(TargetPropertiesProperty, value)
             End Set
         End Property
+        Public Sub New()
+            TargetProperties = New List(Of Object)()
+        End Sub
         Friend Function IsFor(descriptor As ComponentModel.PropertyDescriptor) As Boolean
             Return TargetProperties IsNot Nothing AndAlso TargetProperties.Cast(Of Object).Any(
                 Function(target) descriptor.Name.Equals(target) OrElse (TypeOf target Is Type AndAlso CType(target, Type).IsAssignableFrom(descriptor.PropertyType)))

@@ -22,6 +22,8 @@ Public MustInherit Class ViewContentsViewModelBase
     Inherits ViewModelBase
     Implements ICreatableFrameworkElement
 
+    ' Each setting stands in the property grid under its own property, so the list is hidden there.
+    <Browsable(False)>
     Public MustOverride ReadOnly Property BindSettings As List(Of IBindSettingViewModel)
     Public MustOverride Function CreateFrameworkElement() As FrameworkElement Implements ICreatableFrameworkElement.CreateFrameworkElement
     ''' <summary>
