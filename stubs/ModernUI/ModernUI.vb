@@ -70,7 +70,10 @@ Namespace FirstFloor.ModernUI.Presentation
         Inherits ObservableCollection(Of LinkGroup)
     End Class
 
-    ' Holds the appearance settings and tells listeners when one changes.
+    ' Holds the appearance settings (the light theme at first, as the real library's default) and
+    ' tells listeners when one changes. Each change takes effect on the open windows in a plain
+    ' form: the dark theme gives them a black background and white text, the accent colours their
+    ' border and the "Accent" brush resource, and a large font size a larger font.
     Public Class AppearanceManager
         Implements INotifyPropertyChanged
         Public Shared ReadOnly DarkThemeSource As New Uri("/FirstFloor.ModernUI;component/Assets/ModernUI.Dark.xaml", UriKind.Relative)
@@ -78,7 +81,7 @@ Namespace FirstFloor.ModernUI.Presentation
         Public Shared ReadOnly Property Current As New AppearanceManager()
         Public Event PropertyChanged As PropertyChangedEventHandler Implements INotifyPropertyChanged.PropertyChanged
 
-        Private _ThemeSource As Uri
+        Private _ThemeSource As Uri = LightThemeSource
         Public Property ThemeSource As Uri
             Get
                 Return _ThemeSource
@@ -86,6 +89,7 @@ Namespace FirstFloor.ModernUI.Presentation
             Set(value As Uri)
                 _ThemeSource = value
                 RaiseEvent PropertyChanged(Me, New PropertyChangedEventArgs(NameOf(ThemeSource)))
+                ApplyToOpenWindows()
             End Set
         End Property
 
@@ -97,6 +101,7 @@ Namespace FirstFloor.ModernUI.Presentation
             Set(value As Color)
                 _AccentColor = value
                 RaiseEvent PropertyChanged(Me, New PropertyChangedEventArgs(NameOf(AccentColor)))
+                ApplyToOpenWindows()
             End Set
         End Property
 
@@ -108,8 +113,25 @@ Namespace FirstFloor.ModernUI.Presentation
             Set(value As FontSize)
                 _FontSize = value
                 RaiseEvent PropertyChanged(Me, New PropertyChangedEventArgs(NameOf(FontSize)))
+                ApplyToOpenWindows()
             End Set
         End Property
+
+        Private Sub ApplyToOpenWindows()
+            If Application.Current Is Nothing Then Return
+            Application.Current.Resources("Accent") = New SolidColorBrush(AccentColor)
+            For Each window As Window In Application.Current.Windows
+                Apply(window)
+            Next
+        End Sub
+
+        Friend Sub Apply(window As Window)
+            Dim dark = DarkThemeSource.Equals(ThemeSource)
+            window.Background = If(dark, Brushes.Black, Brushes.White)
+            window.Foreground = If(dark, Brushes.White, Brushes.Black)
+            window.BorderBrush = New SolidColorBrush(AccentColor)
+            window.FontSize = If(FontSize = FontSize.Large, 15, 12)
+        End Sub
     End Class
 End Namespace
 
@@ -132,6 +154,7 @@ Namespace FirstFloor.ModernUI.Windows.Controls
         Private ReadOnly PageHost As New ContentControl()
 
         Private Sub OnLoaded(sender As Object, e As RoutedEventArgs)
+            Presentation.AppearanceManager.Current.Apply(Me)
             If Not HasLinks Then Return
             Dim menu As New WrapPanel()
             For Each link In MenuLinkGroups.SelectMany(Function(g) g.Links).Concat(TitleLinks)

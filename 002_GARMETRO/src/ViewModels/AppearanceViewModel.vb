@@ -193,7 +193,8 @@ Public Class AppearanceViewModel
         Set(value As System.Globalization.CultureInfo)
             ' Cultures are compared by Name, so a different CultureInfo instance for the same
             ' culture counts as no change.
-            If Not m_selectedLanguage.Name = value.Name Then
+            ' No language is chosen yet while the setting holds none of the listed ones.
+            If m_selectedLanguage?.Name <> value.Name Then
                 m_selectedLanguage = value
                 Me.RaisePropertyChanged(NameOf(SelectedLanguage))
 
