@@ -115,7 +115,7 @@ Namespace Xceed.Wpf.Toolkit.PropertyGrid
 
     ' Lists the browsable properties of SelectedObject (only those of PropertyDefinitions when
     ' AutoGenerateProperties is False) by PropertyOrder, each with its display name and an editor:
-    ' the type of its Editor attribute, else a matching EditorTemplateDefinition, else one by type
+    ' a matching EditorTemplateDefinition, else the type of its Editor attribute, else one by type
     ' (check box, enum choice, a list of the items of a collection, or a text box).
     Public Class PropertyGrid
         Inherits ContentControl
@@ -166,10 +166,10 @@ Namespace Xceed.Wpf.Toolkit.PropertyGrid
 
         Private Function CreateEditor(item As PropertyItem) As FrameworkElement
             Dim descriptor = item.PropertyDescriptor
-            Dim editorAttribute = CType(descriptor.Attributes(GetType(ComponentModel.EditorAttribute)), ComponentModel.EditorAttribute)
-            If editorAttribute IsNot Nothing Then Return CType(Activator.CreateInstance(System.Type.GetType(editorAttribute.EditorTypeName)), Editors.ITypeEditor).ResolveEditor(item)
             Dim definition = EditorDefinitions.FirstOrDefault(Function(d) d.IsFor(descriptor))
             If definition IsNot Nothing Then Return New ContentControl With {.Content = item, .ContentTemplate = definition.EditingTemplate}
+            Dim editorAttribute = CType(descriptor.Attributes(GetType(ComponentModel.EditorAttribute)), ComponentModel.EditorAttribute)
+            If editorAttribute IsNot Nothing Then Return CType(Activator.CreateInstance(System.Type.GetType(editorAttribute.EditorTypeName)), Editors.ITypeEditor).ResolveEditor(item)
             Dim type = descriptor.PropertyType
             Dim editor As FrameworkElement
             If type Is GetType(Boolean) Then
