@@ -1,15 +1,18 @@
 ' App starts the program: it hands Livet the UI dispatcher and migrates the settings database,
-' then StartupUri opens the main window, or the auto display for an auto view's shortcut. ServiceProvider answers only requests for
-' IProvideValueTarget, by returning itself, so a caller can supply a target object and property
-' through SetData before passing it on as an IServiceProvider.
+' then StartupUri opens the main window, or the auto display for an auto view's shortcut.
+' ServiceProvider answers only requests for IProvideValueTarget, by returning itself, so a caller
+' can supply a target object and property through SetData before passing it on as an
+' IServiceProvider.
 Class App
     Private Sub App_Startup(sender As Object, e As Windows.StartupEventArgs) Handles Me.Startup
         Livet.DispatcherHelper.UIDispatcher = Dispatcher
         Usecases.MigrateService.SetInitializer()
         ' The appearance saved from the settings page.
-        If My.Settings.ThemeSource IsNot Nothing Then FirstFloor.ModernUI.Presentation.AppearanceManager.Current.ThemeSource = My.Settings.ThemeSource
-        FirstFloor.ModernUI.Presentation.AppearanceManager.Current.AccentColor = My.Settings.Color
-        FirstFloor.ModernUI.Presentation.AppearanceManager.Current.FontSize = My.Settings.Fontsize
+        With FirstFloor.ModernUI.Presentation.AppearanceManager.Current
+            If My.Settings.ThemeSource IsNot Nothing Then .ThemeSource = My.Settings.ThemeSource
+            .AccentColor = My.Settings.Color
+            .FontSize = My.Settings.Fontsize
+        End With
         ' A shortcut of an auto view ("-P <id>" "-DN <device>") starts its auto display instead.
         If e.Args.Any(Function(arg) arg.StartsWith("-P ")) Then StartupUri = New Uri("AutoDisplay.xaml", UriKind.Relative)
     End Sub

@@ -1,7 +1,7 @@
 ' Turns a ViewContents record into the display-time view model for its ViewContentsType. There is
 ' one class for each of sixteen types, covering text, image, shapes, data grid, six chart kinds
-' plus the timeline chart, progress bar, camera, link button and audio. Camera, link button and timeline
-' chart appear only here and not in the editing-side contents factory.
+' plus the timeline chart, progress bar, camera, link button and audio. Camera, link button and
+' timeline chart appear only here and not in the editing-side contents factory.
 Imports Models
 Imports GARMETRO.ViewModels
 

@@ -57,4 +57,14 @@ Public Class NavigateUserControl
             CType(DataContext, ViewModelBase).OnNavigatingFrom(e)
         End If
     End Sub
+
+    ''' <summary>
+    ''' Opens the clicked element's context menu, as a right click does; the edit pages' "+"
+    ''' buttons open their add menus with it.
+    ''' </summary>
+    Protected Sub OpenContextMenu(sender As Object, e As System.Windows.RoutedEventArgs)
+        Dim element = CType(sender, System.Windows.FrameworkElement)
+        element.ContextMenu.PlacementTarget = element
+        element.ContextMenu.IsOpen = True
+    End Sub
 End Class

@@ -88,8 +88,7 @@ Namespace FirstFloor.ModernUI.Presentation
             End Get
             Set(value As Uri)
                 _ThemeSource = value
-                RaiseEvent PropertyChanged(Me, New PropertyChangedEventArgs(NameOf(ThemeSource)))
-                ApplyToOpenWindows()
+                Changed(NameOf(ThemeSource))
             End Set
         End Property
 
@@ -100,8 +99,7 @@ Namespace FirstFloor.ModernUI.Presentation
             End Get
             Set(value As Color)
                 _AccentColor = value
-                RaiseEvent PropertyChanged(Me, New PropertyChangedEventArgs(NameOf(AccentColor)))
-                ApplyToOpenWindows()
+                Changed(NameOf(AccentColor))
             End Set
         End Property
 
@@ -112,12 +110,12 @@ Namespace FirstFloor.ModernUI.Presentation
             End Get
             Set(value As FontSize)
                 _FontSize = value
-                RaiseEvent PropertyChanged(Me, New PropertyChangedEventArgs(NameOf(FontSize)))
-                ApplyToOpenWindows()
+                Changed(NameOf(FontSize))
             End Set
         End Property
 
-        Private Sub ApplyToOpenWindows()
+        Private Sub Changed(propertyName As String)
+            RaiseEvent PropertyChanged(Me, New PropertyChangedEventArgs(propertyName))
             If Application.Current Is Nothing Then Return
             Application.Current.Resources("Accent") = New SolidColorBrush(AccentColor)
             For Each window As Window In Application.Current.Windows

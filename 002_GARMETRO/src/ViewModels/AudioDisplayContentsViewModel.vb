@@ -29,7 +29,6 @@ Namespace ViewModels
                 StopTimer = New System.Windows.Threading.DispatcherTimer()
                 AddHandler StopTimer.Tick, Sub()
                                                StopTimer.Stop()
-                                               RemainingCount = 0
                                                Player.Stop()
                                            End Sub
             End If
