@@ -132,6 +132,36 @@ Public Class DataLayerTests
         Assert.Empty(SettingContext.DbContext.ViewContents)
     End Sub
 
+    ''' <summary>
+    ''' The audio setting window's edit as the view edit page stores it: a column of the resource and
+    ''' a condition on it, in a new Audio part of the saved view.
+    ''' </summary>
+    <Fact>
+    Public Sub AnAudioIsStoredWithTheColumnAndConditionSetForIt()
+        Dim stock = SaveResource("Stock", "qty")
+        Dim service = New ViewDatastoreService()
+        Dim view = Models.View.Create()
+        service.InsertOrUpdateViews({view})
+        service.SaveChanges()
+        Dim setting = BindSetting.Create(BindSetting.BindSettingTypes.Audio)
+        setting.BindColmun = stock.ColumnDefinitions.Single()
+        Dim condition = setting.AddCondition()
+        condition.Comparison = ComparisonPredicate.GreaterThan
+        condition.ConditionValue = "5"
+        view.AddViewParts(ViewParts.ViewPartsTypes.Audio, 0, 0, 0, 0)
+        view.ViewParts.Last.Resource = stock
+        view.ViewParts.Last.ViewContents.First().BindSettings.Clear()
+        view.ViewParts.Last.ViewContents.First().BindSettings.Add(setting)
+        service.SaveChanges()
+        SettingContext.ClearDbContext()
+
+        Dim stored = service.GetView(view.ID).ViewParts.Single()
+        service.LoadBindSettings(stored)
+        Dim contents = stored.ViewContents.Single()
+        Assert.True(contents.ShouldPlaySound({New Dictionary(Of String, String) From {{"qty", "7"}}}))
+        Assert.False(contents.ShouldPlaySound({New Dictionary(Of String, String) From {{"qty", "3"}}}))
+    End Sub
+
     <Fact>
     Public Sub RestoringABackupReplacesTheDatabase()
         SaveResource("Kept")
