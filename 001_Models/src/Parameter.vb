@@ -21,7 +21,7 @@ Public Class Parameter
 
     Public Shared Function RemoveParameterCharacter(value As String) As String
         ' A value that does not match comes back unchanged. Nothing throws ArgumentNullException.
-        Return System.Text.RegularExpressions.Regex.Replace(value, ParameterPattern, String.Empty)
+        Return System.Text.RegularExpressions.Regex.Replace(value, "^@(.*)$", "$1")
     End Function
 
 End Class
