@@ -132,6 +132,22 @@ Public Class DataLayerTests
         Assert.Empty(SettingContext.DbContext.ViewContents)
     End Sub
 
+    <Fact>
+    Public Sub AViewIsCopiedWithItsRotatedContents()
+        Dim service = New ViewDatastoreService()
+        Dim view = Models.View.Create()
+        view.AddViewParts(ViewParts.ViewPartsTypes.Text, 0, 0, 100, 20, name:="Caption")
+        view.ViewParts.Single().ViewContents.Single().Angle = 30
+        service.InsertOrUpdateViews({view})
+        service.SaveChanges()
+
+        Dim copy = service.CloneView(view)
+        service.SaveChanges()
+        SettingContext.ClearDbContext()
+        Assert.NotEqual(view.ID, copy.ID)
+        Assert.Equal(30, service.GetView(copy.ID).ViewParts.Single().ViewContents.Single().Angle)
+    End Sub
+
     ''' <summary>
     ''' The audio setting window's edit as the view edit page stores it: a column of the resource and
     ''' a condition on it, in a new Audio part of the saved view.

@@ -666,7 +666,7 @@ Public Class ViewContents
         Return ChartSeries2ColorBindSetting.GetMatchData(Of Color)(data)
     End Function
     Public Function GetDependentValuePath(data As Dictionary(Of String, String)) As String
-        Return DependentValuePath2BindSetting.GetMatchData(Of String)(data)
+        Return DependentValuePathBindSetting.GetMatchData(Of String)(data)
     End Function
 
     Private _DependentValuePath2BindSetting As BindSetting
@@ -1510,6 +1510,7 @@ Public Class ViewContents
         newItem.Width = Width
         newItem.Height = Height
         newItem.ZIndex = ZIndex
+        newItem.Angle = Angle
         newItem.BindSettings.Clear()
         ' Copying in index order keeps the first and last positions that the paired
         ' DependentValuePath, Minimum and Maximum getters rely on. Reordering here would swap
