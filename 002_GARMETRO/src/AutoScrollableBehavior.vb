@@ -59,14 +59,26 @@ Public Class AutoScrollableBehavior
     Protected Overrides Sub OnAttached()
 
         MyBase.OnAttached()
-        AddHandler AssociatedObject.Loaded, Sub() Call Initialize()
+        AddHandler AssociatedObject.Loaded, AddressOf OnAssociatedObjectLoaded
     End Sub
 
 #End Region
 
 #Region " Methods "
 
+    Private Sub OnAssociatedObjectLoaded(sender As Object, e As RoutedEventArgs)
+
+        Call Initialize()
+
+    End Sub
+
     Private Sub Initialize()
+
+        If _Timer IsNot Nothing Then
+            _Timer.Stop()
+            RemoveHandler _Timer.Tick, AddressOf Scroll
+            _Timer = Nothing
+        End If
 
         ' Expects the template's first visual child to be a Decorator whose direct child is the
         ' ScrollViewer; if that child is another element the behavior stays idle.
@@ -126,6 +138,7 @@ Public Class AutoScrollableBehavior
     Protected Overrides Sub OnDetaching()
 
         MyBase.OnDetaching()
+        RemoveHandler AssociatedObject.Loaded, AddressOf OnAssociatedObjectLoaded
         ' Stopping the timer ends the ticks that would otherwise keep calling Scroll after
         ' detaching.
         If _Timer IsNot Nothing Then _Timer.Stop()
