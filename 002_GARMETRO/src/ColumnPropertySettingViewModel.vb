@@ -20,8 +20,9 @@ Public Class ColumnPropertySettingViewModel
     Public Sub New(bindName As String, viewContents As ViewContents, propertyChangeAction As Action, Optional defaultValueChangeActions As List(Of Action(Of String)) = Nothing)
         MyBase.New(bindName, New BindSetting(), propertyChangeAction, defaultValueChangeActions)
         _ViewContents = viewContents
-        ' When the model has no list, a new empty list is used in its place.
-        _ViewContentsColumnProperty = If(Not IsNothing(viewContents.ViewContentsColumnProperties), viewContents.ViewContentsColumnProperties, New List(Of ViewContentsColumnProperty))
+        ' When the model has no list, it is given a new empty one, so that added columns reach it.
+        If IsNothing(viewContents.ViewContentsColumnProperties) Then viewContents.ViewContentsColumnProperties = New List(Of ViewContentsColumnProperty)
+        _ViewContentsColumnProperty = viewContents.ViewContentsColumnProperties
     End Sub
 
 #Region "ColumnProperties 通知プロパティ"
