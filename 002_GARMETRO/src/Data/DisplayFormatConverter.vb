@@ -1,6 +1,7 @@
 ' Formats the first bound value with DisplayFormatter.Format. The DisplayFormat comes from the
 ' second binding, or from the converter parameter when that binding is missing or null.
 Imports System.Globalization
+Imports System.Windows
 Imports System.Windows.Data
 Imports Models
 
@@ -13,7 +14,7 @@ Public Class DisplayFormatConverter
         ' ElementAtOrDefault gives Nothing for a one-element array instead of throwing, which lets
         ' the parameter fallback take over.
         Dim formatType As Object = values.ElementAtOrDefault(1)
-        If IsNothing(formatType) Then formatType = parameter
+        If IsNothing(formatType) OrElse formatType Is DependencyProperty.UnsetValue Then formatType = parameter
         Return DisplayFormatter.Format(value, CType(formatType, DisplayFormat))
     End Function
 
