@@ -31,8 +31,9 @@ Public Class EnumConverter
     Public Function ConvertBack(value As Object, targetType As Type, parameter As Object, culture As CultureInfo) As Object Implements IValueConverter.ConvertBack
         Dim ParameterString As String = parameter.ToString()
         If String.IsNullOrEmpty(ParameterString) Then Return DependencyProperty.UnsetValue
-        ' The incoming Boolean is not inspected; the member named by the parameter is parsed
-        ' against the binding target type and returned.
+        ' An unchecked button leaves the source alone; otherwise the member named by the parameter
+        ' is parsed against the binding target type and returned.
+        If Not True.Equals(value) Then Return Binding.DoNothing
         Return [Enum].Parse(targetType, ParameterString)
     End Function
 End Class
