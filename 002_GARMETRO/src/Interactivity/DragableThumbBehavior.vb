@@ -129,11 +129,11 @@ Public Class DragableThumbBehavior
     ''' <param name="e"></param>
     ''' <remarks></remarks>
     Private Sub Thumb_DragDelta(sender As Object, e As DragDeltaEventArgs)
-        ' Deltas are floored to whole pixels, so 0.4 becomes 0 and is ignored, while -0.4 becomes
-        ' -1.
+        ' Deltas are floored to whole pixels, so 0.4 becomes 0 and is ignored unless it differs
+        ' from the saved resize delta, while -0.4 becomes -1.
         Dim dragX = Math.Floor(e.HorizontalChange)
         Dim dragY = Math.Floor(e.VerticalChange)
-        If dragX <> 0 OrElse dragY <> 0 Then
+        If dragX <> 0 OrElse dragY <> 0 OrElse dragX <> OldHorizontalChange OrElse dragY <> OldVerticalChange Then
             ' Dragging an unselected part selects it first, through the same Ctrl/Shift rules as a
             ' click, so the loop below moves the intended group.
             If Not ListBoxItem.IsSelected Then
