@@ -122,7 +122,11 @@ Namespace My
                     ' a duplicate key, but the ContainsKey check above raises
                     ' InvalidOperationException first.
                     s_WindowBeingCreated.Add(GetType(T), Nothing)
-                    Return New T()
+                    Try
+                        Return New T()
+                    Finally
+                        s_WindowBeingCreated.Remove(GetType(T))
+                    End Try
                 Else
                     Return Instance
                 End If
