@@ -1,6 +1,7 @@
 ' Represents one undoable edit as a pair of undo and redo delegates, optionally tied to an entity
-' and a property name. Later edits merged into it are kept in CombineOperations. On both undo and
-' redo they are replayed after the entry's own action. OperateDate is refreshed on each merge, so
+' and a property name. Later edits merged into it are kept in CombineOperations. On redo they are
+' replayed after the entry's own action; on undo they are reverted newest first, before the entry's
+' own action. OperateDate is refreshed on each merge, so
 ' UndoRedoService keeps extending the same entry while edits keep arriving within its 300 ms
 ' window.
 Imports Models
@@ -63,12 +64,12 @@ Partial Public Class Operation
 #End Region
 
     Public Sub Undo()
-        UndoAction.Invoke()
-        ' Merged edits are undone in the order they were added, after this entry's own undo
-        ' action.
-        For Each ope In CombineOperations
-            ope.UndoAction.Invoke()
+        ' Merged edits are undone in reverse of the order they were added, before this entry's own
+        ' undo action.
+        For i As Integer = CombineOperations.Count - 1 To 0 Step -1
+            CombineOperations(i).UndoAction.Invoke()
         Next
+        UndoAction.Invoke()
     End Sub
 
     Public Sub Redo()
