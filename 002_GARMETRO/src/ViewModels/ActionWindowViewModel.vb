@@ -26,10 +26,13 @@ Namespace ViewModels
 
         Private Sub Action()
             ' The action runs on a task-pool thread, so the UI stays responsive; the Close message
-            ' is raised only after Invoke returns, and not at all if it throws.
+            ' is raised after Invoke returns, and also if it throws.
             Task.Factory.StartNew(Sub()
-                                      ExcecuteAction.Invoke
-                                      Messenger.Raise(New Livet.Messaging.InteractionMessage("Close"))
+                                      Try
+                                          ExcecuteAction.Invoke
+                                      Finally
+                                          Messenger.Raise(New Livet.Messaging.InteractionMessage("Close"))
+                                      End Try
                                   End Sub)
 
         End Sub
