@@ -105,7 +105,7 @@ Public Class DataGridDisplayContentsViewModel
                                                 Dim index = Me.ViewContents.GetAutoPositionStartIndex(datas) + Me.AutoPositionOffset
                                                 Me.DataGrid.ScrollIntoView(Me.DataGrid.Items.Cast(Of Object).LastOrDefault)
                                                 Me.DataGrid.UpdateLayout()
-                                                Me.DataGrid.ScrollIntoView(Me.DataGrid.Items(If(index > 0, index, 0)))
+                                                Me.DataGrid.ScrollIntoView(Me.DataGrid.Items(If(index > 0, Math.Min(index, Me.DataGrid.Items.Count - 1), 0)))
                                             End If
                                         End Sub)
         ' On the first call the grid is built on the UI thread. The Loaded handler added here runs
@@ -227,7 +227,7 @@ Public Class DataGridDisplayContentsViewModel
     End Sub
 
     ''' <summary>
-    ''' Matches each column to its settings by the current header text and collapses those marked
+    ''' Matches each column to its settings by its data column name and collapses those marked
     ''' invisible. It never sets a column back to visible, and with no column settings nothing
     ''' changes.
     ''' </summary>
@@ -236,7 +236,7 @@ Public Class DataGridDisplayContentsViewModel
         If Not IsNothing(Me.ViewContents.ViewContentsColumnProperties) AndAlso
            Me.ViewContents.ViewContentsColumnProperties.Any Then
             For Each column As DataGridColumn In Me.DataGrid.Columns
-                Dim columnName = CStr(column.Header)
+                Dim columnName = column.SortMemberPath
                 Dim property_ = Me.ViewContents.ViewContentsColumnProperties.FirstOrDefault(Function(c)
                                                                                                 Return c.ColumnDefinition?.ColumnName = columnName
                                                                                             End Function)
@@ -267,7 +267,7 @@ Public Class DataGridDisplayContentsViewModel
                 If TypeOf (column) Is DataGridTextColumn Then
                     Dim textColumn = CType(column, DataGridTextColumn)
 
-                    Dim columnName = CStr(column.Header)
+                    Dim columnName = column.SortMemberPath
 
                     Dim property_ = Me.ViewContents.ViewContentsColumnProperties.FirstOrDefault(Function(c)
                                                                                                     Return c.ColumnDefinition?.ColumnName = columnName
