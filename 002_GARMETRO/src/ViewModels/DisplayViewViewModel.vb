@@ -230,8 +230,9 @@ Namespace ViewModels
         Private _IsRefreshData As Boolean
 
         Private Sub RefreshData()
-            ' Re-entry guard: a call made while a refresh is running returns at once.
-            If IsRefreshData Then
+            ' Re-entry guard: a refresh command made while a refresh is running returns at once;
+            ' a call from Init still loads the new screen.
+            If IsRefreshData AndAlso IsInitialize Then
                 Return
             End If
             IsRefreshData = True
