@@ -162,12 +162,13 @@ Namespace ViewModels
 
                             ' The second series gets its own table, built from its own dependent
                             ' and independent columns with the same sort column.
-                            If UseAxis2 Then
+                            If UseAxis2 AndAlso Not IsNothing(Me.Series2) Then
                                 view2 = datas.
                                     ToDataTable(New String() {Me.ViewContents.SortBindSetting.BindColmun.ColumnName},
                                                 New String() {Me.Series2.DependentValuePath},
                                                 Me.Series2.IndependentValuePath).
                                     DefaultView
+                                view2.Sort = Me.ViewContents.SortBindSetting.BindColmun.ColumnName & " " & sv
                             End If
                         End If
                     End If
@@ -182,7 +183,7 @@ Namespace ViewModels
                                     New String() {Me.Series.DependentValuePath},
                                     Me.Series.IndependentValuePath).
                         DefaultView
-                    If UseAxis2 Then
+                    If UseAxis2 AndAlso Not IsNothing(Me.Series2) Then
                         view2 = datas.
                             ToDataTable(Nothing,
                                         New String() {Me.Series2.DependentValuePath},
@@ -195,7 +196,7 @@ Namespace ViewModels
                 ' owned by it.
                 DispatcherHelper.UIDispatcher.Invoke(Sub()
                                                          CType(Me.Series, DataPointSeries).ItemsSource = view
-                                                         If UseAxis2 Then
+                                                         If Not IsNothing(Me.Series2) Then
                                                              ' Series2 exists only if UseAxis2 was true when the
                                                              ' chart was built.
                                                              Me.Series2.ItemsSource = view2
@@ -206,7 +207,7 @@ Namespace ViewModels
                 ' showing earlier data.
                 DispatcherHelper.UIDispatcher.Invoke(Sub()
                                                          CType(Me.Series, DataPointSeries).ItemsSource = Nothing
-                                                         If UseAxis2 Then
+                                                         If Not IsNothing(Me.Series2) Then
                                                              Me.Series2.ItemsSource = Nothing
                                                          End If
                                                      End Sub)
