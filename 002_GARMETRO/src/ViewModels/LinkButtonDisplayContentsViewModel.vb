@@ -53,7 +53,10 @@ Namespace ViewModels
                     ' to the shell's default handler.
                     _GotoAnotherPageCommand = New ViewModelCommand(
                         Sub()
-                            Process.Start(URLValue)
+                            Dim target As Uri
+                            If Uri.TryCreate(URLValue, UriKind.Absolute, target) AndAlso (target.Scheme = Uri.UriSchemeHttp OrElse target.Scheme = Uri.UriSchemeHttps) Then
+                                Process.Start(target.AbsoluteUri)
+                            End If
                         End Sub)
                 End If
                 Return _GotoAnotherPageCommand
