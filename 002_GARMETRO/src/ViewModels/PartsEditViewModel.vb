@@ -701,7 +701,7 @@ Namespace ViewModels
             ' actions replay this same list.
             Dim targets = ContentsList.Where(Function(c) c.IsSelected).ToList
 
-            If Not IsNothing(targets) Then
+            If targets.Any() Then
                 For Each target As ContentsViewModelBase In targets
                     ' Each item is removed from the model, from the wrapper list and from the data
                     ' store, so it stays consistent in all three places.
