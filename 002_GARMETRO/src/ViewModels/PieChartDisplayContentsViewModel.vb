@@ -172,7 +172,7 @@ Namespace ViewModels
 
         ''' <summary>
         ''' Produces one palette entry per row, in row order. A row whose fill resolves to
-        ''' Transparent takes the next unused entry of the default palette. Any other fill gets a
+        ''' Transparent takes the next entry of the default palette, starting over after the last. Any other fill gets a
         ''' new dictionary whose DataPointStyle paints the slice background with that color. For
         ''' fills Transparent, Red, Transparent the result is default entry 0, a red style, then
         ''' default entry 1.
@@ -184,7 +184,7 @@ Namespace ViewModels
                 Dim r As ResourceDictionary
                 Dim fill As Color = Me.ViewContents.GetFill(data)
                 If fill = Colors.Transparent Then
-                    r = Me.DefaultColorPalettes(index)
+                    r = Me.DefaultColorPalettes(index Mod Me.DefaultColorPalettes.Count)
                     result.Add(r)
                     index += 1
                 Else
