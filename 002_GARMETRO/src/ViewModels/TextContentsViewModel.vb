@@ -195,7 +195,7 @@ Namespace ViewModels
             Set(value As FontFamily)
                 Dim fontFamilyString = FontConverter.FontFamilyToNameConvert(value)
                 Services.UndoRedoService.AddOperation(
-                    New Operation(Of String)(Contents, "FontFamily", Contents.FontFamily, value.ToString(),
+                    New Operation(Of String)(Contents, "FontFamily", Contents.FontFamily, fontFamilyString,
                                              Sub() RaisePropertyChanged("FontFamily")), False)
                 Contents.FontFamily = fontFamilyString
                 PropertyChangeAction.Invoke()
