@@ -117,6 +117,8 @@ Namespace ViewModels
             Me.RaisePropertyChanged(NameOf(Me.FontStyleValue))
             Me.RaisePropertyChanged(NameOf(Me.FontWeightValue))
             Me.RaisePropertyChanged(NameOf(Me.TextAlignmentValue))
+            Me.RaisePropertyChanged(NameOf(Me.TextVerticalAlignmentValue))
+            Me.RaisePropertyChanged(NameOf(Me.DisplayFormatValue))
             Me.RaisePropertyChanged(NameOf(Me.IsTextWrapValue))
         End Sub
 
