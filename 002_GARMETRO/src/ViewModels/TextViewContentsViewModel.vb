@@ -188,6 +188,7 @@ Public Class TextViewContentsViewModel
         ' position, z-order, rotation about its centre bound to Angle, the visibility binding and
         ' both animations.
         SetBaseValue(b)
+        b.SetValue(FrameworkElement.DataContextProperty, Me)
 
         Dim t = New TextBlock()
         ' Passing False leaves the TextBlock without a fixed size, so it lays out inside the
