@@ -85,7 +85,7 @@ Public Class StackedColumnChartContentsViewModel
 
                                                         End Sub, System.Windows.Threading.DispatcherPriority.ApplicationIdle)
 
-        dependentAxis.Orientation = System.Windows.Controls.DataVisualization.Charting.AxisOrientation.X
+        dependentAxis.Orientation = System.Windows.Controls.DataVisualization.Charting.AxisOrientation.Y
         ' When this method runs on the UI thread, this assignment happens before the queued
         ' callback does, so the axis is set before the series reaches the chart.
         series.DependentAxis = dependentAxis
