@@ -365,7 +365,7 @@ Namespace ViewModels
             Dim result As MessageBoxResult = ModernDialog.ShowMessage(My.Resources.Resources.ConfirmDelete,
                                                                       My.Resources.Resources.WarningDialogTitle, MessageBoxButton.YesNo)
 
-            If result = MessageBoxResult.No Then Return
+            If result <> MessageBoxResult.Yes Then Return
             Services.AutoViewDatastoreService.DeleteAutoViews(New AutoView() {AutoView})
             Services.AutoViewDatastoreService.SaveChanges()
             ' Cleared so the navigation below is not stopped by the discard prompt.

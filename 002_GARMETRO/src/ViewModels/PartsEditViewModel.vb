@@ -519,7 +519,7 @@ Namespace ViewModels
             ' Deletes the whole part, not a placed item, and only after the user confirms.
             If ModernDialog.ShowMessage(My.Resources.Resources.ConfirmDelete,
                 My.Resources.Resources.WarningDialogTitle,
-                MessageBoxButton.YesNo) = MessageBoxResult.No Then
+                MessageBoxButton.YesNo) <> MessageBoxResult.Yes Then
                 Return
             End If
 

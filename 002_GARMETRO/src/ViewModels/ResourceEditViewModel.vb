@@ -570,12 +570,12 @@ Namespace ViewModels
 		End Property
 
 		''' <summary>
-		''' Any answer except No deletes the resource and saves. IsChanged is cleared before
+		''' Only Yes deletes the resource and saves. IsChanged is cleared before
 		''' returning to the list, so no discard prompt appears.
 		''' </summary>
 		Private Sub Delete()
 			Dim result = ModernDialog.ShowMessage(My.Resources.ConfirmDelete, My.Resources.WarningDialogTitle, MessageBoxButton.YesNo)
-			If result <> MessageBoxResult.No Then
+			If result = MessageBoxResult.Yes Then
 				Services.ResourceDatastoreService.DeleteResources(
 					{Me.Resource})
 				Services.ResourceDatastoreService.SaveChanges()

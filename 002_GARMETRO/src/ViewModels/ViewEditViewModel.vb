@@ -692,9 +692,9 @@ Public Class ViewEditViewModel
     End Property
     Private Sub Delete()
         Dim ret = ModernDialog.ShowMessage(My.Resources.ConfirmDelete, My.Resources.WarningDialogTitle, MessageBoxButton.YesNo, Nothing)
-        ' Any result other than an explicit No deletes the screen, commits, and returns to the
+        ' Only an explicit Yes deletes the screen, commits, and returns to the
         ' list. IsChanged is cleared before navigating so that leaving does not prompt.
-        If Not ret = MessageBoxResult.No Then
+        If ret = MessageBoxResult.Yes Then
             Services.ViewDatastoreService.DeleteViews(New View() {Me.View})
             'データストアに反映
             Services.ViewDatastoreService.SaveChanges()
@@ -908,7 +908,7 @@ Public Class ViewEditViewModel
         ' SelectedViewParts. Only the wrappers are removed; the model parts stay in View.ViewParts
         ' until Save deletes them, which is why restoring only needs the wrappers added back.
         Dim selectedViewModelList = Me.ViewPartsList.Where(Function(c) c.IsSelected).ToList()
-        If Not IsNothing(selectedViewModelList) Then
+        If Not IsNothing(selectedViewModelList) AndAlso selectedViewModelList.Any Then
             For Each selectedViewModel In selectedViewModelList
                 Me.ViewPartsList.Remove(selectedViewModel)
             Next
