@@ -360,6 +360,7 @@ Public Class WebOutputViewModel
             ' The path must be read before AutoOutputs is replaced, because OutputPath reads the
             ' first current entry; read afterwards it would come from the new entries.
             Dim currentPath = Me.OutputPath
+            Dim currentMenu = Me.IsDisplayMenu
             ' Each distinct selected view becomes a new entry with the kept path, ordered by
             ' AutoView ID; choosing views with IDs 3 and 1 under folder P gives two entries, 1
             ' then 3, both with P.
@@ -367,13 +368,15 @@ Public Class WebOutputViewModel
                                                                             Dim result = AutoOutput.Create()
                                                                             result.AutoView = v.AutoView
                                                                             result.OutputPath = currentPath
+                                                                            result.IsDisplayMenu = currentMenu
 
                                                                             Return result
                                                                         End Function).OrderBy(Function(v) v.AutoView.ID).ToObservableCollection()
-            ' AutoViewTitle and SelectAutoViewContent derive from the new collection, so both are
-            ' re-announced before saving.
+            ' AutoViewTitle, SelectAutoViewContent and IsDisplayMenu derive from the new collection,
+            ' so all three are re-announced before saving.
             RaisePropertyChanged(NameOf(AutoViewTitle))
             RaisePropertyChanged(NameOf(SelectAutoViewContent))
+            RaisePropertyChanged(NameOf(IsDisplayMenu))
             Services.AutoOutputDatastoreService.InsertOrUpdateAutoViews(AutoOutputs)
             Services.AutoOutputDatastoreService.SaveChanges()
         End If
