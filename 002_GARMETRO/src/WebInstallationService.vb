@@ -41,12 +41,13 @@ Public Class WebInstallationService
         Get
             ' Constructing the controller does not check that the service exists, but reading
             ' Status for a missing service throws, so IsInstall needs to be true first.
-            Dim sv As New ServiceController(ApplicationName)
-            If sv.Status = ServiceControllerStatus.Running Then
-                Return True
-            Else
-                Return False
-            End If
+            Using sv As New ServiceController(ApplicationName)
+                If sv.Status = ServiceControllerStatus.Running Then
+                    Return True
+                Else
+                    Return False
+                End If
+            End Using
 
         End Get
     End Property
@@ -90,10 +91,11 @@ Public Class WebInstallationService
     End Function
 
     Public Function GetStatus() As ServiceStatus
-        Dim sv As New ServiceController(ApplicationName)
-        ' ServiceControllerStatus values 1 to 7 line up with the ServiceStatus members, so the
-        ' direct conversion keeps the meaning.
-        Return sv.Status
+        Using sv As New ServiceController(ApplicationName)
+            ' ServiceControllerStatus values 1 to 7 line up with the ServiceStatus members, so the
+            ' direct conversion keeps the meaning.
+            Return sv.Status
+        End Using
     End Function
 
     Public Sub StartService()
