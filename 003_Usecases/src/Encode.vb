@@ -114,7 +114,7 @@ Friend Class Encode
 			If bytCode(lngCounter) = &H1B Then       'Escシーケンスをチェック
 				If lngCounter > UBound(bytCode) - 2 Then
 				Else
-					If bytCode(lngCounter + 1) = &H28 And bytCode(lngCounter + 1) <= &H42 Then      ' ASCII
+					If bytCode(lngCounter + 1) = &H28 And bytCode(lngCounter + 2) = &H42 Then      ' ASCII
 						modeCode = JISMODE.asci
 						strCode = strCode + Multi_ByteWeight * 3    'シーケンスが合っていたのでJIS判定
 						lngCounter = lngCounter + 2
@@ -122,8 +122,7 @@ Friend Class Encode
 							JudgeJIS = JUDGEFIX
 							Exit Function
 						End If
-					End If
-					If bytCode(lngCounter + 1) = &H28 And bytCode(lngCounter + 1) <= &H4A Then      ' ROMAN
+					ElseIf bytCode(lngCounter + 1) = &H28 And bytCode(lngCounter + 2) = &H4A Then      ' ROMAN
 						modeCode = JISMODE.roma
 						strCode = strCode + Multi_ByteWeight * 3    'シーケンスが合っていたのでJIS判定
 						lngCounter = lngCounter + 2
@@ -131,8 +130,7 @@ Friend Class Encode
 							JudgeJIS = JUDGEFIX
 							Exit Function
 						End If
-					End If
-					If bytCode(lngCounter + 1) = &H28 And bytCode(lngCounter + 1) <= &H49 Then      ' 半角カナ
+					ElseIf bytCode(lngCounter + 1) = &H28 And bytCode(lngCounter + 2) = &H49 Then      ' 半角カナ
 						modeCode = JISMODE.kana
 						strCode = strCode + Multi_ByteWeight * 3    'シーケンスが合っていたのでJIS判定
 						lngCounter = lngCounter + 2
@@ -140,8 +138,7 @@ Friend Class Encode
 							JudgeJIS = JUDGEFIX
 							Exit Function
 						End If
-					End If
-					If bytCode(lngCounter + 1) = &H24 And bytCode(lngCounter + 1) <= &H40 Then      ' 漢字(旧仕様)
+					ElseIf bytCode(lngCounter + 1) = &H24 And bytCode(lngCounter + 2) = &H40 Then      ' 漢字(旧仕様)
 						modeCode = JISMODE.kanO
 						strCode = strCode + Multi_ByteWeight * 3    'シーケンスが合っていたのでJIS判定
 						lngCounter = lngCounter + 2
@@ -149,8 +146,7 @@ Friend Class Encode
 							JudgeJIS = JUDGEFIX
 							Exit Function
 						End If
-					End If
-					If bytCode(lngCounter + 1) = &H24 And bytCode(lngCounter + 1) <= &H42 Then      ' 漢字(現在)
+					ElseIf bytCode(lngCounter + 1) = &H24 And bytCode(lngCounter + 2) = &H42 Then      ' 漢字(現在)
 						modeCode = JISMODE.kanN
 						strCode = strCode + Multi_ByteWeight * 3    'シーケンスが合っていたのでJIS判定
 						lngCounter = lngCounter + 2
@@ -158,8 +154,7 @@ Friend Class Encode
 							JudgeJIS = JUDGEFIX
 							Exit Function
 						End If
-					End If
-					If bytCode(lngCounter + 1) = &H24 And bytCode(lngCounter + 1) <= &H44 Then      ' 保留
+					ElseIf bytCode(lngCounter + 1) = &H24 And bytCode(lngCounter + 2) = &H44 Then      ' 保留
 						modeCode = JISMODE.kanH
 						strCode = strCode + Multi_ByteWeight * 3    'シーケンスが合っていたのでJIS判定
 						lngCounter = lngCounter + 2
@@ -190,10 +185,10 @@ Friend Class Encode
 					Case JISMODE.kanO, JISMODE.kanN, JISMODE.kanH
 						If lngCounter > UBound(bytCode) - 1 Then
 						Else
-							' In a kanji mode the current byte and the one before must both be
+							' In a kanji mode the current byte and the one after must both be
 							' 21-7E. A match scores 4 and skips the following byte.
 							If bytCode(lngCounter) >= &H21 And bytCode(lngCounter) <= &H7E And _
-								   bytCode(lngCounter - 1) >= &H21 And bytCode(lngCounter - 1) <= &H7E Then  'ダブルバイト
+								   bytCode(lngCounter + 1) >= &H21 And bytCode(lngCounter + 1) <= &H7E Then  'ダブルバイト
 								strCode = strCode + Multi_ByteWeight * 2   ' シーケンスが合っていて2Byte文字ならJIS判定
 								lngCounter = lngCounter + 1
 							End If
@@ -361,8 +356,8 @@ Friend Class Encode
 					If CommandResult = True Then                        'base64-mode
 						If InStr(strBase64, Chr(bytCode(lngCounter))) > 0 Then
 							' Example: modside 3 gives 18 bits, so bytShift 2, bytAppend 2 and
-							' bit 3. Each / result is rounded into its Long.
-							bytShift = modside * 6 / 8
+							' bit 3. The \ quotient drops its fraction.
+							bytShift = modside * 6 \ 8
 							bytAppend = modside * 6 - bytShift * 8
 							bit = 2 ^ bytAppend - 1
 							modside = modside + 1
