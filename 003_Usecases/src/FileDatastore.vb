@@ -111,37 +111,39 @@ Public Class FileDatastore(Of T As EntityBase)
     ''' </summary>
     ''' <param name="changeValues"></param>
     Public Sub InsertOrUpdate(changeValues As IEnumerable(Of T)) Implements IDatastore(Of T).InsertOrUpdate
-        '取得する
-        Dim allValues = GetValues.ToList
+        SyncLock Me.FileLockObject
+            '取得する
+            Dim allValues = GetValues.ToList
 
-        'IDの最大値を探す
-        Dim currentMaxValue As Integer
-        If allValues.Any = False Then
-            currentMaxValue = 0
-        Else
-            ' New IDs continue from the highest stored ID. Stored IDs 3 and 7 plus two new items
-            ' give 8 and 9. An empty file starts at 1. If the highest item is deleted, its ID is
-            ' reused.
-            currentMaxValue = allValues.Max(Function(c) c.ID)
-        End If
-
-        '新しく追加するアイテムには連番のidを追加する
-        For Each item In changeValues
-            ' Contains uses T's equality. An item not found is treated as new and its ID is
-            ' overwritten.
-            If allValues.Contains(item) = False Then
-                currentMaxValue += 1
-                item.ID = currentMaxValue
+            'IDの最大値を探す
+            Dim currentMaxValue As Integer
+            If allValues.Any = False Then
+                currentMaxValue = 0
+            Else
+                ' New IDs continue from the highest stored ID. Stored IDs 3 and 7 plus two new items
+                ' give 8 and 9. An empty file starts at 1. If the highest item is deleted, its ID is
+                ' reused.
+                currentMaxValue = allValues.Max(Function(c) c.ID)
             End If
-        Next
 
-        '更新する
-        allValues.RemoveAll(Function(c) changeValues.Contains(c))
-        ' Updated items are removed and then appended, so they move to the end of the saved list.
-        allValues.AddRange(changeValues)
+            '新しく追加するアイテムには連番のidを追加する
+            For Each item In changeValues
+                ' Contains uses T's equality. An item not found is treated as new and its ID is
+                ' overwritten.
+                If allValues.Contains(item) = False Then
+                    currentMaxValue += 1
+                    item.ID = currentMaxValue
+                End If
+            Next
 
-        '保存する
-        Me.SaveValues(allValues)
+            '更新する
+            allValues.RemoveAll(Function(c) changeValues.Contains(c))
+            ' Updated items are removed and then appended, so they move to the end of the saved list.
+            allValues.AddRange(changeValues)
+
+            '保存する
+            Me.SaveValues(allValues)
+        End SyncLock
     End Sub
 #End Region
 
@@ -151,14 +153,16 @@ Public Class FileDatastore(Of T As EntityBase)
     ''' </summary>
     ''' <param name="changeValues"></param>
     Public Sub Delete(changeValues As IEnumerable(Of T)) Implements IDatastore(Of T).Delete
-        '取得する
-        Dim allValues = GetValues.ToList
+        SyncLock Me.FileLockObject
+            '取得する
+            Dim allValues = GetValues.ToList
 
-        '削除する
-        allValues.RemoveAll(Function(c) changeValues.Contains(c))
+            '削除する
+            allValues.RemoveAll(Function(c) changeValues.Contains(c))
 
-        '保存する
-        Me.SaveValues(allValues)
+            '保存する
+            Me.SaveValues(allValues)
+        End SyncLock
     End Sub
 #End Region
 
