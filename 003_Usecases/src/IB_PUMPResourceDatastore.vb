@@ -57,10 +57,8 @@ Public Class IB_PUMPResourceDatastore(Of IEnumerable)
             If connection IsNot Nothing AndAlso connection.State = ConnectionState.Closed Then
                 connection.Open()
             End If
-            Using sqlAdapter As New SqlCeDataAdapter
-                Dim data_adapter As SqlCeDataAdapter
-                data_adapter = New SqlCeDataAdapter(sql, connection)
-                data_adapter.Fill(data_table)
+            Using sqlAdapter As New SqlCeDataAdapter(sql, connection), sqlCommand = sqlAdapter.SelectCommand
+                sqlAdapter.Fill(data_table)
                 'Select data from db
             End Using
         Catch ex As Exception
