@@ -15,6 +15,7 @@ Namespace Migrations
         
         Public Overrides Sub Down()
             DropForeignKey("AutoOutputs", "FK_dbo.AutoOutputs_dbo.AutoViews_AutoView_ID")
+            AddForeignKey("AutoOutputs", "AutoView_ID", "AutoViews", "ID")
         End Sub
     End Class
 End Namespace
