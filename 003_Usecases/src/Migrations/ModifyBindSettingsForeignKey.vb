@@ -13,6 +13,7 @@ Namespace Migrations
         
         Public Overrides Sub Down()
             DropForeignKey("BindSettings", "FK_dbo.BindSettings_dbo.ColumnDefinitions_BindColmun_ID")
+            AddForeignKey("BindSettings", "BindColmun_ID", "ColumnDefinitions", "ID", False)
         End Sub
     End Class
 End Namespace
