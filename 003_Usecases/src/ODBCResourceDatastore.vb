@@ -105,20 +105,20 @@ Public Class ODBCResourceDatastore(Of IEnumerable)
 
         Try
             'SQLとコネクションからコマンドを作成
-            Dim cmd As OdbcCommand = New OdbcCommand(sql, con)
+            Using cmd As OdbcCommand = New OdbcCommand(sql, con)
 
-            ' The default of -1 leaves the driver's timeout unchanged.
-            If timeout > -1 Then
-                cmd.CommandTimeout = timeout
-            End If
-            'コマンドからアダプタを作成
-            Dim da As OdbcDataAdapter = New OdbcDataAdapter(cmd)
+                ' The default of -1 leaves the driver's timeout unchanged.
+                If timeout > -1 Then
+                    cmd.CommandTimeout = timeout
+                End If
+                'コマンドからアダプタを作成
+                Using da As OdbcDataAdapter = New OdbcDataAdapter(cmd)
 
-            'アダプタを使ってDataTableに値を設定
-            da.Fill(dt)
+                    'アダプタを使ってDataTableに値を設定
+                    da.Fill(dt)
 
-            da.Dispose()
-            cmd.Dispose()
+                End Using
+            End Using
         Catch ex As Exception
             ' The original error is kept as the InnerException.
             Throw New Exception("ExecuteSql Error", ex)
