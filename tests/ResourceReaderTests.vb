@@ -23,6 +23,8 @@ Public Class ResourceReaderTests
         Assert.Equal("b", rows(1)("Name"))
         Assert.Equal("2", rows(1)("Count"))
         Assert.Equal(String.Empty, rows(0)("Extra"))
+        ' A resource's first read loads its rows even when no refresh is asked for.
+        Assert.Equal(2, New ResourceDataDatastoreService().GetResources(r, False).Count())
     End Sub
 
     <Fact>

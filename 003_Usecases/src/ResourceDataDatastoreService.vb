@@ -17,9 +17,6 @@ Public Class ResourceDataDatastoreService
 
             If Not ResourceDataDataStores.TryGetValue(resource.ID, container) Then
                 container = CreateContainer(resource)
-            End If
-
-            If Not ResourceDataDataStores.TryGetValue(resource.ID, container) Then
                 container.Reflesh(resource, True)
             ElseIf isReflesh Then
                 container.Reflesh(resource, True)
