@@ -27,7 +27,7 @@ Public Class ResourceDatastoreService
             If l.ID = 0 Then
                 SettingContext.DbContext.Resources.Add(l)
             Else
-                For Each nk In resource
+                For Each nk In {l}
                     ' Unique keys and their columns are loaded with each view part so the ID
                     ' comparisons below use stored data.
                     Dim partsList = SettingContext.DbContext.ViewParts.Include("UniqueKey.ColumnDefinition").Where(Function(c) nk.ID = c.Resource.ID)
