@@ -33,9 +33,9 @@ Public Class ServiceProvider
         End If
     End Function
 
-    Friend Sub SetData(targetObject__1 As Object, targetProperty__2 As Object)
-        m_TargetObject = targetObject__1
-        m_TargetProperty = targetProperty__2
+    Friend Sub SetData(targetObject As Object, targetProperty As Object)
+        m_TargetObject = targetObject
+        m_TargetProperty = targetProperty
     End Sub
 
     Public ReadOnly Property TargetObject As Object Implements System.Windows.Markup.IProvideValueTarget.TargetObject
