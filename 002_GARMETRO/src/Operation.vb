@@ -6,7 +6,7 @@
 ' window.
 Imports Models
 
-Partial Public Class Operation
+Public Class Operation
 
     Public Sub New(ByVal targetEntity As EntityBase, ByVal targetPropertyName As String,
                              ByVal undo As Action, ByVal redo As Action)

@@ -1,7 +1,7 @@
 ' Reversible property change built from two actions handed to the base Operation with its target
 ' entity and property name: the first sets the named property back to oldValue, the second sets
 ' newValue, and each then runs the callback.
-Partial Public Class Operation(Of T)
+Public Class Operation(Of T)
     Inherits Operation
 
     Public Sub New(obj As Models.EntityBase, propatyName As String, oldValue As T, newValue As T, callback As Action)
