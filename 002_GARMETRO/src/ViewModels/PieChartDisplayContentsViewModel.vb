@@ -172,8 +172,9 @@ Namespace ViewModels
 
         ''' <summary>
         ''' Produces one palette entry per row, in row order. A row whose fill resolves to
-        ''' Transparent takes the next entry of the default palette, starting over after the last. Any other fill gets a
-        ''' new dictionary whose DataPointStyle paints the slice background with that color. For
+        ''' Transparent takes the next entry of the default palette, starting over after the last. Any
+        ''' other fill gets a new dictionary whose DataPointStyle paints the slice background with
+        ''' that color. For
         ''' fills Transparent, Red, Transparent the result is default entry 0, a red style, then
         ''' default entry 1.
         ''' </summary>
